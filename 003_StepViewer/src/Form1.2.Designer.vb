@@ -1,0 +1,56 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RibbonButton2 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton1 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton3 As System.Windows.Forms.RibbonButton
+    Friend WithEvents Ribbon2 As System.Windows.Forms.Ribbon
+    Friend WithEvents RibbonTab3 As System.Windows.Forms.RibbonTab
+    Friend WithEvents RibbonButton7 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton9 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonTab1 As System.Windows.Forms.RibbonTab
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonTextBox3 As System.Windows.Forms.RibbonTextBox
+    Friend WithEvents RibbonOrbRecentItem1 As System.Windows.Forms.RibbonOrbRecentItem
+    Friend WithEvents RibbonPanel12 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonButton17 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonCheckBox3 As System.Windows.Forms.RibbonCheckBox
+    Friend WithEvents RibbonCheckBox4 As System.Windows.Forms.RibbonCheckBox
+    Friend WithEvents RibbonButton11 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanel8 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonCheckBox5 As System.Windows.Forms.RibbonCheckBox
+    Friend WithEvents RibbonCheckBox6 As System.Windows.Forms.RibbonCheckBox
+    Friend WithEvents RibbonButton5 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton12 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton14 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanel5 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents Bearbeiten As System.Windows.Forms.RibbonTab
+    Friend WithEvents RibbonPanel2 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonButton8 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton6 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanel4 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonButton13 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton4 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonSeparator1 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonPanel1 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonPanel3 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonComboBox2 As System.Windows.Forms.RibbonComboBox
+    Friend WithEvents RibbonLabel5 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel6 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel7 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel8 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel9 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonTab2 As System.Windows.Forms.RibbonTab
+    Friend WithEvents RibbonPanel6 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonSeparator5 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonComboBox1 As System.Windows.Forms.RibbonComboBox
+    Friend WithEvents RibbonLabel13 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel14 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel21 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel22 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel23 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel24 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel25 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel26 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel27 As System.Windows.Forms.RibbonLabel
+End Class

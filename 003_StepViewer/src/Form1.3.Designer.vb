@@ -1,0 +1,51 @@
+Partial Class Form1
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents RibbonLabel28 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel29 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel30 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel31 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel32 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonSeparator2 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonLabel19 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel20 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonSeparator6 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonLabel36 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonSeparator7 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonSeparator8 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonButton21 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonSeparator9 As System.Windows.Forms.RibbonSeparator
+    Friend WithEvents RibbonLabel37 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel65 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonButton19 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton18 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanel7 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonLabel2 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonComboBox3 As System.Windows.Forms.RibbonComboBox
+    Friend WithEvents RibbonLabel4 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel10 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel11 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel15 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel16 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel17 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel18 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel34 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonPanel13 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonLabel12 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel73 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel74 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel76 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel75 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonLabel77 As System.Windows.Forms.RibbonLabel
+    Friend WithEvents RibbonButton15 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton16 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton23 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton24 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton25 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonPanel9 As System.Windows.Forms.RibbonPanel
+    Friend WithEvents RibbonButton22 As System.Windows.Forms.RibbonButton
+    Friend WithEvents Timer2 As System.Windows.Forms.Timer
+    Friend WithEvents Timer3 As System.Windows.Forms.Timer
+    Friend WithEvents Timer4 As System.Windows.Forms.Timer
+    Friend WithEvents Timer5 As System.Windows.Forms.Timer
+End Class
