@@ -1,0 +1,1 @@
+' Stand-in for the Office Ribbon control (classes System.Windows.Forms.Ribbon*).

@@ -1,0 +1,1 @@
+' Stand-in for SlimDX (DirectX for .NET): real vector/matrix maths, plain device objects.

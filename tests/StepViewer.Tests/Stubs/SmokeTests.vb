@@ -1,0 +1,6 @@
+Public Class SmokeTests
+    <Fact>
+    Public Sub TempDirIsMade()
+        Assert.True(Directory.Exists(NewTempDir()))
+    End Sub
+End Class
