@@ -221,6 +221,17 @@ Public Class FpvCamera
         UpdateProjection()
     End Sub
 
+    Public Function GetRay(posX As Integer, posY As Integer) As Ray
+        ' Left-handed perspective, as Camera.GetRay: pixel to view-space slope at depth 1, then
+        ' the inverse view moves it to the eye.
+        Dim ndcX As Single = (2.0F * posX / _ClientWidth - 1.0F) / _Projection.M11
+        Dim ndcY As Single = (-2.0F * posY / _ClientHeight + 1.0F) / _Projection.M22
+        Dim viewInverse As Matrix = Matrix.Invert(_View)
+        Dim resultRay As Ray = New Ray(Vector3.TransformCoordinate(Vector3.Zero, viewInverse), Vector3.TransformNormal(New Vector3(ndcX, ndcY, 1.0F), viewInverse))
+        resultRay.Direction.Normalize()
+        Return resultRay
+    End Function
+
     Public Sub Lift(delta As Single)
         Elevation = _CamElevation + delta
     End Sub

@@ -755,19 +755,22 @@ Public MustInherit Class MUPReader
 
                             If coorX < _Metrics.MinX Then
                                 _Metrics.MinX = coorX
-                            ElseIf coorX > _Metrics.MaxX Then
+                            End If
+                            If coorX > _Metrics.MaxX Then
                                 _Metrics.MaxX = coorX
                             End If
 
                             If coorY < _Metrics.MinY Then
                                 _Metrics.MinY = coorY
-                            ElseIf coorY > _Metrics.MaxY Then
+                            End If
+                            If coorY > _Metrics.MaxY Then
                                 _Metrics.MaxY = coorY
                             End If
 
                             If coorZ < _Metrics.MinZ Then
                                 _Metrics.MinZ = coorZ
-                            ElseIf coorZ > _Metrics.MaxZ Then
+                            End If
+                            If coorZ > _Metrics.MaxZ Then
                                 _Metrics.MaxZ = coorZ
                             End If
 

@@ -27,6 +27,7 @@ Public Class MouseProvider
 		LeftDrag
 		MiddleDrag
 		RightDrag
+		DoubleClick
 	End Enum
 
 	Public Structure MouseData
@@ -55,6 +56,7 @@ Public Class MouseProvider
 		AddHandler control.MouseDown, AddressOf ButtonDown
 		AddHandler control.MouseUp, AddressOf ButtonUp
 		AddHandler control.MouseClick, AddressOf ButtonClick
+		AddHandler control.MouseDoubleClick, AddressOf ButtonDoubleClick
 
 		' Legacy support
 		If legacy Then
@@ -92,6 +94,14 @@ Public Class MouseProvider
 				Exit Sub            '  Invalid button passed exit sub
 		End Select
 		_Data.MouseKey = e.Button
+		RaiseEvent OnControlMouseChanges(_Data)
+	End Sub
+
+	Private Sub ButtonDoubleClick(s As Object, e As MouseEventArgs)
+		' Any button; MouseKey tells which, Position where.
+		_Data.MouseEvent = MouseEvents.DoubleClick
+		_Data.MouseKey = e.Button
+		_Data.Position = e.Location
 		RaiseEvent OnControlMouseChanges(_Data)
 	End Sub
 

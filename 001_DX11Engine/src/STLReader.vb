@@ -502,17 +502,20 @@ Public MustInherit Class STLReader
         ' Update the model metrics
         If V.X < _Metrics.MinX Then
             _Metrics.MinX = V.X
-        ElseIf V.X > _Metrics.MaxX Then
+        End If
+        If V.X > _Metrics.MaxX Then
             _Metrics.MaxX = V.X
         End If
         If V.Y < _Metrics.MinY Then
             _Metrics.MinY = V.Y
-        ElseIf V.Y > _Metrics.MaxY Then
+        End If
+        If V.Y > _Metrics.MaxY Then
             _Metrics.MaxY = V.Y
         End If
         If V.Z < _Metrics.MinZ Then
             _Metrics.MinZ = V.Z
-        ElseIf V.Z > _Metrics.MaxZ Then
+        End If
+        If V.Z > _Metrics.MaxZ Then
             _Metrics.MaxZ = V.Z
         End If
 
@@ -684,17 +687,20 @@ Public MustInherit Class STLReader
         ' Update the model metrics
         If v.X < _Metrics.MinX Then
             _Metrics.MinX = v.X
-        ElseIf v.X > _Metrics.MaxX Then
+        End If
+        If v.X > _Metrics.MaxX Then
             _Metrics.MaxX = v.X
         End If
         If v.Y < _Metrics.MinY Then
             _Metrics.MinY = v.Y
-        ElseIf v.Y > _Metrics.MaxY Then
+        End If
+        If v.Y > _Metrics.MaxY Then
             _Metrics.MaxY = v.Y
         End If
         If v.Z < _Metrics.MinZ Then
             _Metrics.MinZ = v.Z
-        ElseIf v.Z > _Metrics.MaxZ Then
+        End If
+        If v.Z > _Metrics.MaxZ Then
             _Metrics.MaxZ = v.Z
         End If
 

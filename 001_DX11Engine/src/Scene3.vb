@@ -611,9 +611,9 @@ Public Class Scene3
 
 #End Region
 
-#Region "Internal Methods-NYI"
+#Region "Internal Methods"
     Public Function GetCameraRay(PosX As Integer, PosY As Integer) As Ray
-        Return New Ray()
+        Return _Camera.GetRay(PosX, PosY)
     End Function
 #End Region
 

@@ -102,6 +102,8 @@ Public Class Scene4
       Return _BasicLights.DirLight1
     End Get
     Set(value As LightSource.DirectionalLight)
+      _BasicLights.DirLight1 = value
+      _BasicLights.Update()
     End Set
   End Property
 
@@ -110,6 +112,8 @@ Public Class Scene4
       Return _BasicLights.DirLight2
     End Get
     Set(value As LightSource.DirectionalLight)
+      _BasicLights.DirLight2 = value
+      _BasicLights.Update()
     End Set
   End Property
 
@@ -118,6 +122,8 @@ Public Class Scene4
       Return _BasicLights.DirLight3
     End Get
     Set(value As LightSource.DirectionalLight)
+      _BasicLights.DirLight3 = value
+      _BasicLights.Update()
     End Set
   End Property
 

@@ -321,7 +321,7 @@ Public Class ShaderManagement
             Me._DicSamplerState.Add(key, pNewSs)
 
         Catch ex As Exception
-            Me._LastError = EngineResultType.EngineResult.GeometryShaderCreationFailed
+            Me._LastError = EngineResultType.EngineResult.SamplerStateCreationFailed
             Console.WriteLine("ShaderManagement: Error: " & key & " - " & ex.Message)
             Return Nothing
         End Try

@@ -736,17 +736,20 @@ Public MustInherit Class StudioReader
             ' Get the metrics while reading the 3D coords for the vertices
             If VertexBuffer(i).X < ObjectMetrics.MinX Then
                 ObjectMetrics.MinX = VertexBuffer(i).X
-            ElseIf VertexBuffer(i).X > ObjectMetrics.MaxX Then
+            End If
+            If VertexBuffer(i).X > ObjectMetrics.MaxX Then
                 ObjectMetrics.MaxX = VertexBuffer(i).X
             End If
             If VertexBuffer(i).Y < ObjectMetrics.MinY Then
                 ObjectMetrics.MinY = VertexBuffer(i).Y
-            ElseIf VertexBuffer(i).Y > ObjectMetrics.MaxY Then
+            End If
+            If VertexBuffer(i).Y > ObjectMetrics.MaxY Then
                 ObjectMetrics.MaxY = VertexBuffer(i).Y
             End If
             If VertexBuffer(i).Z < ObjectMetrics.MinZ Then
                 ObjectMetrics.MinZ = VertexBuffer(i).Z
-            ElseIf VertexBuffer(i).Z > ObjectMetrics.MaxZ Then
+            End If
+            If VertexBuffer(i).Z > ObjectMetrics.MaxZ Then
                 ObjectMetrics.MaxZ = VertexBuffer(i).Z
             End If
         Next

@@ -71,7 +71,7 @@ Public Class WBOITResolveShaderWrapper
         _D3D11Context.InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(Nothing, 0, 0))
         ' With no buffers and no input layout, the vertex shader gets no vertex data. It has to
         ' build the quad from the vertex index alone.
-        _D3D11Context.InputAssembler.SetIndexBuffer(Nothing, Format.Unknown, 0)
+        _D3D11Context.InputAssembler.SetIndexBuffer(Nothing, SlimDX.DXGI.Format.Unknown, 0)
         _D3D11Context.InputAssembler.InputLayout = Nothing
         ' Draw relies on this topology: four strip vertices form the two triangles of one quad.
         _D3D11Context.InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleStrip

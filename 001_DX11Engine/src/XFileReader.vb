@@ -1120,17 +1120,20 @@ Public MustInherit Class XFileReader
                 ' Metrics
                 If tempPosition.X < _Metrics.MinX Then
                     _Metrics.MinX = tempPosition.X
-                ElseIf tempPosition.X > _Metrics.MaxX Then
+                End If
+                If tempPosition.X > _Metrics.MaxX Then
                     _Metrics.MaxX = tempPosition.X
                 End If
                 If tempPosition.Y < _Metrics.MinY Then
                     _Metrics.MinY = tempPosition.Y
-                ElseIf tempPosition.Y > _Metrics.MaxY Then
+                End If
+                If tempPosition.Y > _Metrics.MaxY Then
                     _Metrics.MaxY = tempPosition.Y
                 End If
                 If tempPosition.Z < _Metrics.MinZ Then
                     _Metrics.MinZ = tempPosition.Z
-                ElseIf tempPosition.Z > _Metrics.MaxZ Then
+                End If
+                If tempPosition.Z > _Metrics.MaxZ Then
                     _Metrics.MaxZ = tempPosition.Z
                 End If
 
@@ -1245,17 +1248,20 @@ Public MustInherit Class XFileReader
                 ' Metrics
                 If tempPosition.X < _Metrics.MinX Then
                     _Metrics.MinX = tempPosition.X
-                ElseIf tempPosition.X > _Metrics.MaxX Then
+                End If
+                If tempPosition.X > _Metrics.MaxX Then
                     _Metrics.MaxX = tempPosition.X
                 End If
                 If tempPosition.Y < _Metrics.MinY Then
                     _Metrics.MinY = tempPosition.Y
-                ElseIf tempPosition.Y > _Metrics.MaxY Then
+                End If
+                If tempPosition.Y > _Metrics.MaxY Then
                     _Metrics.MaxY = tempPosition.Y
                 End If
                 If tempPosition.Z < _Metrics.MinZ Then
                     _Metrics.MinZ = tempPosition.Z
-                ElseIf tempPosition.Z > _Metrics.MaxZ Then
+                End If
+                If tempPosition.Z > _Metrics.MaxZ Then
                     _Metrics.MaxZ = tempPosition.Z
                 End If
 

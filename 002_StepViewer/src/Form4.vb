@@ -86,7 +86,7 @@ l0:
 
             i = Len(cad_file_output)
             For j = 1 To i
-                If Mid(cad_file_output, j, 1) = " " Then Mid(cad_file_output, j, 1) = " "
+                If Mid(cad_file_output, j, 1) = "=" Then Mid(cad_file_output, j, 1) = " "
             Next j
 
             Exit Sub

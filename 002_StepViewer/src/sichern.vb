@@ -1,4 +1,4 @@
-Module sichern
+Module sichern_
 
     ''' <summary>
     ''' Sets kbl to the ratio rounded up, from 1 to 8. For example, 10 / 4 = 2.5 gives 3. A ratio of

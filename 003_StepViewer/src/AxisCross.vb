@@ -37,7 +37,7 @@ Public Class AxisCross
     Private _Layout As VertexLayoutType.VertexLayout
 
     ' Stores the last reported error that occured
-    Private _LastError As EngineResultType.EngineResult = EngineResultType.EngineResult.S_OK
+    Private _LastError As EngineResultType.EngineResult = EngineResultType.EngineResult.OK
 
 #End Region
 
@@ -59,7 +59,7 @@ Public Class AxisCross
     ''' </summary>
     Public ReadOnly Property LastError() As DX11Engine.EngineResultType.EngineResult
         Get
-            ' Only set on failure and never reset to S_OK, so it holds the most recent error.
+            ' Only set on failure and never reset to OK, so it holds the most recent error.
             Return _LastError
         End Get
     End Property
@@ -78,7 +78,7 @@ Public Class AxisCross
 
         ' Validate
         If dX11Device Is Nothing Then
-            _LastError = EngineResultType.EngineResult.D3D11_Device_Invalid
+            _LastError = EngineResultType.EngineResult.InvalidDevice
             Return
         End If
 
@@ -86,7 +86,7 @@ Public Class AxisCross
         If nelka = 0 Then
 
             ' With no elements there is nothing to draw, so no buffers are created.
-            _LastError = EngineResultType.EngineResult.AxisCross_Element_Problem
+            _LastError = EngineResultType.EngineResult.NoDataFound
             Exit Sub
         End If
 
@@ -99,13 +99,13 @@ Public Class AxisCross
 
         ' The device and context must be set before this, since buffer creation uses _D3D11Device.
         If Not CreateVertexBuffer() Then
-            _LastError = EngineResultType.EngineResult.AxisCross_CreateVertexBuffer_Failed
+            _LastError = EngineResultType.EngineResult.VertexBufferCreationFailed
             Return
         End If
 
         ' On failure the vertex buffer already exists and is only released when Dispose is called.
         If Not CreateIndexBuffer() Then
-            _LastError = EngineResultType.EngineResult.AxisCross_CreateIndexBuffer_Failed
+            _LastError = EngineResultType.EngineResult.IndexBufferCreationFailed
             Return
         End If
 
@@ -126,7 +126,7 @@ Public Class AxisCross
     Public Sub Apply(ByVal context As SlimDX.Direct3D11.DeviceContext)
 
         If context Is Nothing Then
-            _LastError = EngineResultType.EngineResult.Context_Invalid
+            _LastError = EngineResultType.EngineResult.InvalidContext
             Console.WriteLine("AxisCross.Apply: Invalid context.")
             Return
         End If
@@ -145,7 +145,7 @@ Public Class AxisCross
 
         ' Buffers are missing when construction failed or after Dispose.
         If _VertexBuffer Is Nothing Or _IndexBuffer Is Nothing Then
-            _LastError = EngineResultType.EngineResult.Object_Buffer_Invalid
+            _LastError = EngineResultType.EngineResult.InvalidVertexOrIndexBuffer
             Console.WriteLine("AxisCross.Apply: Invalid vertex or index buffer.")
             Return
         End If
@@ -176,7 +176,7 @@ Public Class AxisCross
 
         ' Expects Apply to have bound topology and buffers to the same context beforehand.
         If _VertexBuffer Is Nothing Or _IndexBuffer Is Nothing Then
-            _LastError = EngineResultType.EngineResult.Object_Buffer_Invalid
+            _LastError = EngineResultType.EngineResult.InvalidVertexOrIndexBuffer
             Console.WriteLine("AxisCross.Draw: Invalid vertex or index buffer.")
             Return
         End If

@@ -6,7 +6,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Public Sub ibe_erstellen()
-        Dim g1c As Matrix = _Scene.ViewProjection
+        Dim g1c As SlimDX.Matrix = _Scene.ViewProjection
         Dim ssp As Vector3
         Dim xv, yv, zv, xsp, ysp, zsp As Single
         Dim i, n, N1, n2, n3, rgbint, rrot, bblau, ggruen As Integer
@@ -624,9 +624,9 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Ribbonlabel5_Click(sender As Object, e As EventArgs) Handles RibbonLabel5.Click
-        ' Starting at character 6 removes the first five characters of the rank prefix that
+        ' Starting at character 7 removes the six-character rank prefix (" 1.   ") that
         ' netzwerk_einladen puts before each name.
-        datei_name = Mid(RibbonLabel5.Text, 6, Len(RibbonLabel5.Text))
+        datei_name = Mid(RibbonLabel5.Text, 7, Len(RibbonLabel5.Text))
         wert_2 = 1
 
         If datei_name = "" Then Exit Sub
@@ -634,7 +634,7 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Ribbonlabel6_Click(sender As Object, e As EventArgs) Handles RibbonLabel6.Click
-        datei_name = Mid(RibbonLabel6.Text, 6, Len(RibbonLabel6.Text))
+        datei_name = Mid(RibbonLabel6.Text, 7, Len(RibbonLabel6.Text))
         wert_2 = 1
 
         If datei_name = "" Then Exit Sub
@@ -642,7 +642,7 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Ribbonlabel7_Click(sender As Object, e As EventArgs) Handles RibbonLabel7.Click
-        datei_name = Mid(RibbonLabel7.Text, 6, Len(RibbonLabel7.Text))
+        datei_name = Mid(RibbonLabel7.Text, 7, Len(RibbonLabel7.Text))
         wert_2 = 1
 
         If datei_name = "" Then Exit Sub
@@ -650,14 +650,14 @@ Partial Public Class Form1
 
     End Sub
     Private Sub Ribbonlabel8_Click(sender As Object, e As EventArgs) Handles RibbonLabel8.Click
-        datei_name = Mid(RibbonLabel8.Text, 6, Len(RibbonLabel8.Text))
+        datei_name = Mid(RibbonLabel8.Text, 7, Len(RibbonLabel8.Text))
         wert_2 = 1
 
         If datei_name = "" Then Exit Sub
         sichern_.einladen()
     End Sub
     Private Sub Ribbonlabel9_Click(sender As Object, e As EventArgs) Handles RibbonLabel9.Click
-        datei_name = Mid(RibbonLabel9.Text, 6, Len(RibbonLabel9.Text))
+        datei_name = Mid(RibbonLabel9.Text, 7, Len(RibbonLabel9.Text))
         wert_2 = 1
 
         If datei_name = "" Then Exit Sub

@@ -6,7 +6,7 @@ Public Class GeometryData
  Inherits DX11Engine.IsDisposable
  Private _D3D11Device As Direct3D11.Device
  Private _D3D11Context As Direct3D11.DeviceContext
- Private _LastError As DX11Engine.EngineResultType.EngineResult = DX11Engine.EngineResultType.EngineResult.eResult_Ok
+ Private _LastError As DX11Engine.EngineResultType.EngineResult = DX11Engine.EngineResultType.EngineResult.OK
  Private _Layout As DX11Engine.VertexLayoutType.VertexLayout
  Private _VertexBuffer As Direct3D11.Buffer
  Private _IndexBuffer As Direct3D11.Buffer
@@ -26,28 +26,28 @@ Public Class GeometryData
  Public Sub New(ByVal dX11Device As DX11Engine.DX11Device, ByVal layout As DX11Engine.VertexLayoutType.VertexLayout)
   Dim ok As Boolean
    If dX11Device Is Nothing Then
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidPointer
+    _LastError = DX11Engine.EngineResultType.EngineResult.InvalidDevice
     Exit Sub
    End If
    ' A model with no faces is rejected here, since a zero-byte buffer cannot be created.
    If nfla = 0 Then
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidFormat
+    _LastError = DX11Engine.EngineResultType.EngineResult.NoDataFound
     Exit Sub
    End If
    _D3D11Device = dX11Device.D3D11Device
    _D3D11Context = _D3D11Device.ImmediateContext
    _Layout = layout
    Select Case _Layout
-    Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Position
-    Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Normal
-    Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_PositionNormalColored
+    Case DX11Engine.VertexLayoutType.VertexLayout.PositionOnly
+    Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormal
+    Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColored
      ConvertIn5Colors()
      ok = CreateVertexBufferPNC()
-    Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_TextureCoords1
-    Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Positioned
+    Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalTextured
+    Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColoredTextured
      ConvertIn5Colors()
     Case Else
-     _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidLayout
+     _LastError = DX11Engine.EngineResultType.EngineResult.UnsupportedLayout
      Exit Sub
    End Select
    If Not ok Then
@@ -55,7 +55,7 @@ Public Class GeometryData
      _VertexBuffer.Dispose()
      _VertexBuffer = Nothing
     End If
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_CreateVertexBufferFailed
+    _LastError = DX11Engine.EngineResultType.EngineResult.VertexBufferCreationFailed
     Exit Sub
    End If
    ' Hidden faces and groups are skipped, so fewer triangles than nfla may be written; only
@@ -68,7 +68,7 @@ Public Class GeometryData
        _IndexBuffer.Dispose()
        _IndexBuffer = Nothing
       End If
-      _LastError = DX11Engine.EngineResultType.EngineResult.eResult_CreateIndexBufferFailed
+      _LastError = DX11Engine.EngineResultType.EngineResult.IndexBufferCreationFailed
       Exit Sub
     End If
    ' The handler is attached only after both buffers exist, so the buffers are released when the
@@ -77,7 +77,7 @@ Public Class GeometryData
  End Sub
  Public Sub Apply(ByVal Context As DeviceContext)
   If Context Is Nothing Then
-   _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidContext
+   _LastError = DX11Engine.EngineResultType.EngineResult.InvalidContext
    Console.WriteLine("GeometryData.Apply: Invalid context.")
   Else
    ' The new context is kept, so later Draw and DrawFacet calls also go to it.
@@ -87,49 +87,49 @@ Public Class GeometryData
  End Sub
  Public Sub Apply()
   If _VertexBuffer Is Nothing Or _IndexBuffer Is Nothing Then
-   _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidBuffer
+   _LastError = DX11Engine.EngineResultType.EngineResult.InvalidVertexOrIndexBuffer
    Console.WriteLine("GeometryData.Apply: Invalid vertex or index buffer.")
    Exit Sub
   End If
   Select Case _Layout
-   Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Position
+   Case DX11Engine.VertexLayoutType.VertexLayout.PositionOnly
     With _D3D11Context
      .InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleList
-     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Position), 0))
+     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.PositionOnly), 0))
      ' R32_UInt must match the UInt32 values written in CreateIndexBuffer.
      .InputAssembler.SetIndexBuffer(_IndexBuffer, Format.R32_UInt, 0)
     End With
-   Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Normal
+   Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormal
     With _D3D11Context
      .InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleList
-     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Normal), 0))
+     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.PositionNormal), 0))
      .InputAssembler.SetIndexBuffer(_IndexBuffer, Format.R32_UInt, 0)
     End With
-   Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_PositionNormalColored
+   Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColored
     With _D3D11Context
      .InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleList
-     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_PositionNormalColored), 0))
+     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColored), 0))
      .InputAssembler.SetIndexBuffer(_IndexBuffer, Format.R32_UInt, 0)
     End With
-   Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_TextureCoords1
+   Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalTextured
     With _D3D11Context
      .InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleList
-     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_TextureCoords1), 0))
+     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.PositionNormalTextured), 0))
      .InputAssembler.SetIndexBuffer(_IndexBuffer, Format.R32_UInt, 0)
     End With
-   Case DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Positioned
+   Case DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColoredTextured
     With _D3D11Context
      .InputAssembler.PrimitiveTopology = PrimitiveTopology.TriangleList
-     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.VertexLayout_Positioned), 0))
+     .InputAssembler.SetVertexBuffers(0, New VertexBufferBinding(_VertexBuffer, DX11Engine.CustomVertex.StrideSize(DX11Engine.VertexLayoutType.VertexLayout.PositionNormalColoredTextured), 0))
      .InputAssembler.SetIndexBuffer(_IndexBuffer, Format.R32_UInt, 0)
     End With
    Case Else
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidLayout
+    _LastError = DX11Engine.EngineResultType.EngineResult.UnsupportedLayout
   End Select
  End Sub
  Public Sub Draw()
   If _VertexBuffer Is Nothing Or _IndexBuffer Is Nothing Then
-   _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidBuffer
+   _LastError = DX11Engine.EngineResultType.EngineResult.InvalidVertexOrIndexBuffer
    Console.WriteLine("GeometryData.Draw: Invalid vertex or index buffer.")
    Exit Sub
   End If
@@ -138,7 +138,7 @@ Public Class GeometryData
  End Sub
  Public Sub DrawFacet(ByVal FacetIndex As Integer)
   If _VertexBuffer Is Nothing Or _IndexBuffer Is Nothing Then
-   _LastError = DX11Engine.EngineResultType.EngineResult.eResult_InvalidBuffer
+   _LastError = DX11Engine.EngineResultType.EngineResult.InvalidVertexOrIndexBuffer
    Console.WriteLine("GeometryData.DrawFacet: Invalid vertex or index buffer.")
    Exit Sub
   End If
@@ -254,7 +254,7 @@ Public Class GeometryData
     d3dData.Close()
     CreateVertexBufferPNC = True
    Catch ex As Exception
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_CreateVertexBufferFailed
+    _LastError = DX11Engine.EngineResultType.EngineResult.VertexBufferCreationFailed
     Debug.Print("CreateVertexBufferPNC: " & ex.ToString)
     CreateVertexBufferPNC = False
    Finally
@@ -281,7 +281,7 @@ Public Class GeometryData
     d3dData.Close()
     CreateIndexBuffer = True
    Catch ex As Exception
-    _LastError = DX11Engine.EngineResultType.EngineResult.eResult_CreateIndexBufferFailed
+    _LastError = DX11Engine.EngineResultType.EngineResult.IndexBufferCreationFailed
     Debug.Print("CreateIndexBuffer: Error: " & ex.ToString)
     CreateIndexBuffer = False
    Finally

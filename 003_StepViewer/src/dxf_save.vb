@@ -171,7 +171,17 @@ Public Class dxf_save
         'write the table section 2
         'mit Layerliste
         writer3.WriteLine("0")
-        writer3.WriteLine("layer")
+        writer3.WriteLine("SECTION")
+        writer3.WriteLine("2")
+        writer3.WriteLine("TABLES")
+        writer3.WriteLine("0")
+        writer3.WriteLine("TABLE")
+        writer3.WriteLine("2")
+        writer3.WriteLine("LAYER")
+        writer3.WriteLine("70")
+        writer3.WriteLine("1")
+        writer3.WriteLine("0")
+        writer3.WriteLine("LAYER")
         writer3.WriteLine("2")
         writer3.WriteLine("NETZEG1E")
         writer3.WriteLine("70")

@@ -1,6 +1,6 @@
 Public Class messen
     Private Sub messpunkte_auflisten_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Call WindowBringToTopAbsoluteNoActivate(Me)
+        Call WindowLayout.WindowBringToTopAbsoluteNoActivate(Me)
         Me.Left = 0
         Me.Top = 152
 

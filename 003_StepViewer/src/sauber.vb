@@ -36,7 +36,7 @@ Public Class sauber
                 in5_farben_merken(ein, zwei) = in5(ein, zwei)
             Next zwei
         Next ein
-        WindowBringToTopAbsoluteNoActivate(Me)
+        WindowLayout.WindowBringToTopAbsoluteNoActivate(Me)
 
         wert_2 = 1
         If reduce_modell = 1 Then

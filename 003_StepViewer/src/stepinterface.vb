@@ -281,7 +281,7 @@ fehler_einl_fem:
             sw.WriteLine("    endloop")
             sw.WriteLine("  endfacet")
         Next i
-        sw.WriteLine("end solid")
+        sw.WriteLine("endsolid")
 
         sw.Close()
         ' The message appears only when wert is 5, and wert is reset to 0 either way. Str puts a

@@ -1,0 +1,14 @@
+// VswPNCT_pHnWc: PositionNormalColoredTextured vertex in object space -> clip position, world normal, colour.
+#include "OBJECT"
+
+struct VS_IN { float3 P : POSITION; float3 N : NORMAL; float3 C : COLOR; float2 T : TEXCOORD; };
+struct VS_OUT { float4 pH : SV_Position; float3 nW : NORMAL; float3 c : COLOR; };
+
+VS_OUT VShader(VS_IN v)
+{
+    VS_OUT o;
+    o.pH = mul(float4(v.P, 1.0f), WorldViewProj);
+    o.nW = mul(v.N, (float3x3)WorldInvTranspose);
+    o.c = v.C;
+    return o;
+}

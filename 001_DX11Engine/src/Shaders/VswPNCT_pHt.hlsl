@@ -1,0 +1,13 @@
+// VswPNCT_pHt: PositionNormalColoredTextured vertex in object space -> clip position, UV.
+#include "OBJECT"
+
+struct VS_IN { float3 P : POSITION; float3 N : NORMAL; float3 C : COLOR; float2 T : TEXCOORD; };
+struct VS_OUT { float4 pH : SV_Position; float2 t : TEXCOORD; };
+
+VS_OUT VShader(VS_IN v)
+{
+    VS_OUT o;
+    o.pH = mul(float4(v.P, 1.0f), WorldViewProj);
+    o.t = v.T;
+    return o;
+}

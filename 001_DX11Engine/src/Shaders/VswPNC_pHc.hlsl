@@ -1,0 +1,13 @@
+// VswPNC_pHc: PositionNormalColored vertex in object space -> clip position, colour.
+#include "OBJECT"
+
+struct VS_IN { float3 P : POSITION; float3 N : NORMAL; float3 C : COLOR; };
+struct VS_OUT { float4 pH : SV_Position; float3 c : COLOR; };
+
+VS_OUT VShader(VS_IN v)
+{
+    VS_OUT o;
+    o.pH = mul(float4(v.P, 1.0f), WorldViewProj);
+    o.c = v.C;
+    return o;
+}

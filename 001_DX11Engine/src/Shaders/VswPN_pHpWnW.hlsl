@@ -1,0 +1,14 @@
+// VswPN_pHpWnW: PositionNormal vertex in object space -> clip position, world position, world normal.
+#include "OBJECT"
+
+struct VS_IN { float3 P : POSITION; float3 N : NORMAL; };
+struct VS_OUT { float4 pH : SV_Position; float3 pW : WORLDPOS; float3 nW : NORMAL; };
+
+VS_OUT VShader(VS_IN v)
+{
+    VS_OUT o;
+    o.pH = mul(float4(v.P, 1.0f), WorldViewProj);
+    o.pW = mul(float4(v.P, 1.0f), World).xyz;
+    o.nW = mul(v.N, (float3x3)WorldInvTranspose);
+    return o;
+}

@@ -1,0 +1,12 @@
+// VswPT_pH: PositionTextured vertex in object space -> clip position.
+#include "OBJECT"
+
+struct VS_IN { float3 P : POSITION; float2 T : TEXCOORD; };
+struct VS_OUT { float4 pH : SV_Position; };
+
+VS_OUT VShader(VS_IN v)
+{
+    VS_OUT o;
+    o.pH = mul(float4(v.P, 1.0f), WorldViewProj);
+    return o;
+}
