@@ -64,7 +64,7 @@ Partial Class Form3
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(88, 13)
         Me.Label2.TabIndex = 3
-        Me.Label2.Text = "Converted file (output):"
+        Me.Label2.Text = "Output file:"
         '
         'TextBox1
         '

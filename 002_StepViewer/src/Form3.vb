@@ -173,8 +173,14 @@ fehler:
             dreiecke.Add(d)
         Next
 
-        Directory.CreateDirectory(Path.GetDirectoryName(ausgabe.Replace("\"c, Path.DirectorySeparatorChar)))
-        Dim sw As New StreamWriter(ausgabe)
+        Dim sw As StreamWriter
+        Try
+            sw = New StreamWriter(ausgabe)
+        Catch ex As DirectoryNotFoundException
+            ' A missing output folder (as Converter\MUP beside the program on a first run) is made.
+            Directory.CreateDirectory(Path.GetDirectoryName(ausgabe.Replace("\"c, Path.DirectorySeparatorChar)))
+            sw = New StreamWriter(ausgabe)
+        End Try
         Select Case filter
             Case 2
                 sw.WriteLine("# StepViewer Converter: " & kx.Count & " vertices, " & dreiecke.Count & " faces")

@@ -223,7 +223,7 @@ Public Class AxisCross
 
             ' Each element writes two vertices, the points in7ka(i, 1) and in7ka(i, 2), which the
             ' LineList joins as one segment.
-            For i As Integer = 1 To (-1) * nelka
+            For i As Integer = 1 To nelka
 
                 'Direction x
                 Index0 = in7ka(i, 1)

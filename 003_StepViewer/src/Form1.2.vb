@@ -115,15 +115,11 @@ Partial Public Class Form1
                 ze_za = zsp
 
 
-                ' The box extents are scaled by the scene rotation components, and the largest
-                ' absolute value becomes the new scale. Extents of 10, 4 and 2 with rotation
-                ' (1,1,1) give xmaxver 10.
+                ' The largest box extent becomes the new scale. Extents of 10, 4 and 2 give
+                ' xmaxver 10.
                 xsp = Math.Abs(xmin - xmax)
                 ysp = Math.Abs(ymin - ymax)
                 zsp = Math.Abs(zmin - zmax)
-                xsp = xsp * _Scene.Rotation.X
-                ysp = ysp * _Scene.Rotation.Y
-                zsp = zsp * _Scene.Rotation.Z
 
                 xmaxver = Math.Abs(xsp)
                 If xmaxver < Math.Abs(ysp) Then xmaxver = Math.Abs(ysp)
@@ -269,11 +265,11 @@ Partial Public Class Form1
         netzwerk_path = System.Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) _
           & "\net3ds.ini"
 
-        ' BaseDirectory ends with a backslash, so the search starts before it and cuts back to the
-        ' parent folder. C:\App\bin\ becomes C:\App.
+        ' BaseDirectory ends with a backslash (a slash under Mono on Linux), so the search starts
+        ' before it and cuts back to the parent folder. C:\App\bin\ becomes C:\App.
         laenge = Len(pfad) - 1
         For n = laenge To 1 Step -1
-            If Mid(pfad, n, 1) = "\" Then Exit For
+            If Mid(pfad, n, 1) = "\" Or Mid(pfad, n, 1) = "/" Then Exit For
         Next
         pfad = Mid(pfad, 1, n - 1)
         ' Without the settings file, every folder defaults to a subfolder of that parent.

@@ -77,7 +77,7 @@ Partial Public Class Form1
     Private Sub MouseInput(ByVal Data As MouseData)
         Dim f1, f2, f3 As Integer
         Select Case Data.MouseEvent
-            Case MouseEvents.MouseDoubleClick
+            Case MouseEvents.DoubleClick
                 If knoten_modus = 1 Then
                     _SelectedVertex = FindVertex(_MouseProvider.Data.Position.X, _MouseProvider.Data.Position.Y)
                     ' Only a positive index counts as a hit; anything else leaves the outputs
@@ -150,7 +150,7 @@ Partial Public Class Form1
                 End If
 
 
-            Case MouseEvents.MouseDown
+            Case MouseEvents.LeftDown
                 ' rechteck_aufziehen goes 1 (armed by the zoom-box button), then 2 (start corner
                 ' stored on this press), then 10 on release. Rotation starts only at 0, so the
                 ' press that begins the box never rotates the model.
@@ -162,7 +162,7 @@ Partial Public Class Form1
                 If rechteck_aufziehen = 0 Then
                     _Scene.RotateByMouseStart(Data.Position)
                 End If
-            Case MouseEvents.MouseScroll
+            Case MouseEvents.MiddleDown
                 _Scene.PanByMouseStart(Data.Position)
                 RenderPanel.Cursor = Cursors.SizeAll
                 ' Only a part double-click sets pan_wieder_einschalten; until then a scroll press
@@ -176,11 +176,11 @@ Partial Public Class Form1
                         flaechen_modus = 0
                         Dim i, ie As Integer
                         ie = 0
-                        ' Every element flagged in ibe joins group ngrup and all flags are
+                        ' Every element flagged in ibe joins group ngr_neu and all flags are
                         ' cleared, so a second scroll press finds nothing left to move.
                         For iall = 1 To nel
                             If ibe(iall) = 1 Then
-                                le(iall) = ngrup
+                                le(iall) = ngr_neu
                                 ie = ie + 1
                             End If
                             ibe(iall) = 0
@@ -268,15 +268,15 @@ Partial Public Class Form1
 
                 End If
 
-            Case MouseEvents.MouseDrag
+            Case MouseEvents.LeftDrag
                 If rechteck_aufziehen = 0 Then
                     _Scene.RotateByMouseDrag(Data.Position)
                     Render()
                 End If
-            Case MouseEvents.MouseScrollDrag
+            Case MouseEvents.MiddleDrag
                 _Scene.PanByMouseDrag(Data.Position)
                 Render()
-            Case MouseEvents.MouseWheel
+            Case MouseEvents.Wheel
                 If Data.WheelDelta < 0 Then
                     ' Each wheel event scales xmaxver by 1 percent, and the two steps do not
                     ' cancel: one step down and one up turn 100 into 99 and then 99.99. A delta of
@@ -289,7 +289,7 @@ Partial Public Class Form1
                 ' previous-view slots hold the current state.
                 vorige_ansicht_sichern()
                 Render2()
-            Case MouseEvents.MouseUp
+            Case MouseEvents.LeftUp
 
                 _Scene.RotateByMouseEnd()
                 vorige_ansicht_sichern()
@@ -314,10 +314,10 @@ Partial Public Class Form1
                     ibe_erstellen()
                     aktion = 0
                 End If
-            Case MouseEvents.MouseScrollEnd
+            Case MouseEvents.MiddleUp
                 _Scene.PanByMouseEnd()
                 RenderPanel.Cursor = Cursors.Default
-            Case MouseEvents.MouseMove
+            Case MouseEvents.Move
                 ' A value of 5 is a one-shot request: the next mouse move clears it and returns to
                 ' the main view.
                 If wert_m8 = 5.0 Then
@@ -392,19 +392,18 @@ Partial Public Class Form1
         ' Saving first lets the previous-view button undo a preset, until the next mouse release
         ' or wheel step overwrites the slots.
         vorige_ansicht_sichern()
-        ' Codes 3 to 8, 10 and 12 pick a preset. Codes 9 and 11 match no branch, so they only save
-        ' the previous view and render.
+        ' Codes 3 to 12 pick the preset their label names (" 3.   Bottom" ... "12.  North-East-View").
         If data1(1, 1) = 3 Then
-            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Isometric)
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Bottom)
         End If
         If data1(1, 1) = 4 Then
-            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.IsometricMirror)
-        End If
-        If data1(1, 1) = 5 Then
             _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Top)
         End If
+        If data1(1, 1) = 5 Then
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Rear)
+        End If
         If data1(1, 1) = 6 Then
-            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Bottom)
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Front)
         End If
         If data1(1, 1) = 7 Then
             _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Left)
@@ -412,15 +411,17 @@ Partial Public Class Form1
         If data1(1, 1) = 8 Then
             _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Right)
         End If
-
-        ' Front and back force the left-handed setting; the other presets keep the current one.
+        If data1(1, 1) = 9 Then
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.IsoTopSE)
+        End If
         If data1(1, 1) = 10 Then
-            _Scene.RightHanded = False
-            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Front)
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.IsoTopSW)
+        End If
+        If data1(1, 1) = 11 Then
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.IsoTopNW)
         End If
         If data1(1, 1) = 12 Then
-            _Scene.RightHanded = False
-            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.Back)
+            _Scene.SetView(DX11Engine.ViewPresetType.ViewPreset.IsoTopNE)
         End If
         Render2()
     End Sub

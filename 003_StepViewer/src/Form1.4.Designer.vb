@@ -15,6 +15,6 @@ Partial Class Form1
     Friend WithEvents Label2 As System.Windows.Forms.Label
     Friend WithEvents RenderPanel As System.Windows.Forms.Panel
     Friend WithEvents RibbonLabel1 As System.Windows.Forms.RibbonLabel
-    Friend WithEvents a As System.Windows.Forms.RibbonOrbMenuItem
+    Friend WithEvents AboutOrbMenuItem As System.Windows.Forms.RibbonOrbMenuItem
     Friend WithEvents RibbonLabel35 As System.Windows.Forms.RibbonLabel
 End Class

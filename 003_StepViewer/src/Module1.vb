@@ -90,6 +90,8 @@ Module Module1
     Public autocad_version As Integer
     Public markup_anzahl As Integer
     Public markup_erstellen As Integer
+    ''' <summary>Text markups (line 1..8, markup), as the $MARKUP block holds them: 1 text, 2 x, 3 y (panel pixels), 4 colour name (black, blue, green, cyan, red, magenta, yellow, white), 5..8 unused.</summary>
+    Public markup_felder(,) As String
     Public messpunkte_erzeugen As Integer
     Public koordinaten_sichern As Integer
     Public msimplification As Integer

@@ -246,7 +246,9 @@ Public Class _3ds
 
         nfla = nel
 
-        ' kfl is not resized here, so it must already have at least nel rows and columns up to 10.
+        ' One face per element; kfl is sized here like in7 and le (columns up to 11, as the other
+        ' loaders size it).
+        ReDim kfl(nel, 11)
         For i = 1 To nel
             For jv = 1 To 3
                 kfl(i, jv) = in7(i, jv)

@@ -174,9 +174,9 @@ Public Class faktor
                     If o10.Checked = True Then din8(i, 3) = din8(i, 3) + ze_z + coor_faktor
                 End If
                 If o4.Checked = True Then
-                    If o8.Checked = True Then din8(i, 1) = coor_faktor + xe_z
-                    If o9.Checked = True Then din8(i, 2) = coor_faktor + ye_z
-                    If o10.Checked = True Then din8(i, 3) = coor_faktor + ze_z
+                    If o8.Checked = True Then din8(i, 1) = coor_faktor
+                    If o9.Checked = True Then din8(i, 2) = coor_faktor
+                    If o10.Checked = True Then din8(i, 3) = coor_faktor
                 End If
 
                 If o8.Checked = True Then din8(i, 1) = din8(i, 1) - xe_z

@@ -133,6 +133,7 @@ Partial Public Class import
         ' "kontakt.exe" in kontakt_stl_starten resolve there. ChDir alone does not switch the
         ' drive.
         sAppPath1 = System.AppDomain.CurrentDomain.BaseDirectory
+        If sAppPath1_haupt = "" Then sAppPath1_haupt = sAppPath1
         ChDrive((Mid(sAppPath1, 1, 1)))
         ChDir(sAppPath1)
         Label2.Text = "Number of Nodes    = " + Str(neck)
@@ -314,6 +315,7 @@ Partial Public Class import
 
         ' A new import resets the mesh. When adding, existing nodes, triangles and groups are kept
         ' and appended to.
+        felder_anlegen()
         If datei_hinzufügen = 0 Then
             neck = 0
             nfla = 0

@@ -40,9 +40,9 @@ Partial Public Class dbCOOR
         For i = 1 To neck
             dr = dt.NewRow()
             dr(0) = i
-            dr(1) = Str(din8(i, 1))
-            dr(2) = Str(din8(i, 2))
-            dr(3) = Str(din8(i, 3))
+            dr(1) = Str(din8(i, 1) + xe_z)
+            dr(2) = Str(din8(i, 2) + ye_z)
+            dr(3) = Str(din8(i, 3) + ze_z)
             dt.Rows.Add(dr)
         Next
 

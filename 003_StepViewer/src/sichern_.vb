@@ -6,7 +6,8 @@ Imports System.Globalization
 ''' adding, saving and exporting model files. The MUP/FEM layout is the one 001's MUPReader reads:
 ''' $NGR (group rows: type in columns 24-31, material 37-52, colour R*65536+G*256+B in 57-71),
 ''' $EKN (group in columns 7-10, nodes in 12-17, 19-24, 26-31), $COOR (X, Y, Z in 17-30, 32-45,
-''' 47-60), optional $ZOOM_DX11, $ZOOM and $MARKUP blocks, then -ENDE-.
+''' 47-60), optional $ZOOM_DX11 and $ZOOM blocks (read over) and $MARKUP (text markups), then
+''' -ENDE-.
 ''' </summary>
 Partial Module sichern_
 
@@ -68,6 +69,7 @@ Partial Module sichern_
             nel = 0
             nfla = 0
             ngrup = 0
+            markup_anzahl = 0
         End If
         k0 = neck
         e0 = nel
@@ -163,10 +165,14 @@ Partial Module sichern_
                         End If
                     End If
                 Case "$MARKUP"
-                    ' A count, then eight lines per markup: passed over.
+                    ' A count, then eight lines per text markup (markup_felder 1..8).
                     k = Val(reader.ReadLine)
-                    For i = 1 To 8 * k
-                        zeile = reader.ReadLine
+                    If markup_felder Is Nothing OrElse UBound(markup_felder, 2) < markup_anzahl + k Then ReDim Preserve markup_felder(8, markup_anzahl + k)
+                    For i = 1 To k
+                        markup_anzahl = markup_anzahl + 1
+                        For n3 = 1 To 8
+                            markup_felder(n3, markup_anzahl) = reader.ReadLine
+                        Next n3
                     Next i
                 Case "-ENDE-"
                     Exit Do
@@ -257,6 +263,15 @@ fehler_einladen:
         For i = 1 To neck
             writer.WriteLine(CStr(i).PadLeft(16) & zahl14(din8(i, 1) + xe_z) & " " & zahl14(din8(i, 2) + ye_z) & " " & zahl14(din8(i, 3) + ze_z))
         Next i
+        If markup_anzahl > 0 Then
+            writer.WriteLine("$MARKUP")
+            writer.WriteLine(Str(markup_anzahl))
+            For i = 1 To markup_anzahl
+                For g = 1 To 8
+                    writer.WriteLine(markup_felder(g, i))
+                Next g
+            Next i
+        End If
         writer.WriteLine("-ENDE-")
         writer.Close()
         Exit Sub
@@ -396,6 +411,7 @@ fehler_obj:
         If datei_hinzufügen = 1 Then
             ngrup = ngrup - 1
         Else
+            felder_anlegen()
             neck = 0
             nel = 0
             nfla = 0
@@ -551,6 +567,14 @@ fehler_dxf:
         in5(g, 8) = Int((farbwert Mod 65536) / 256)
         in5(g, 9) = farbwert Mod 256
         in5(g, 6) = RGB(in5(g, 7), in5(g, 8), in5(g, 9))
+    End Sub
+
+    ''' <summary>
+    ''' Sizes the model arrays to the limits when they are not yet (before an STL or DXF import,
+    ''' whose size is not known beforehand).
+    ''' </summary>
+    Public Sub felder_anlegen()
+        felder_pruefen(din8zulaessig, in7zulaessig, 1)
     End Sub
 
     ' Sizes the model arrays for a new model that is larger than they are.

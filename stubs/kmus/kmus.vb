@@ -21,7 +21,13 @@ Module kmus
             Console.WriteLine("usage: kmus.exe input.stp file.txt [precision]")
             Return 1
         End If
-        Dim text As String = File.ReadAllText(args(0))
+        Dim text As String
+        Try
+            text = File.ReadAllText(args(0))
+        Catch ex As IOException
+            Console.WriteLine("kmus: cannot read " & args(0) & ": " & ex.Message)
+            Return 1
+        End Try
         Dim daten As Integer = text.IndexOf("DATA;")
         If daten < 0 Then
             Console.WriteLine("kmus: no DATA section in " & args(0))

@@ -51,12 +51,15 @@ ENDSEC;
 END-ISO-10303-21;
 "
 
+    Private Shared ReadOnly Prog As String = AppDomain.CurrentDomain.BaseDirectory
+
     Public Sub New()
         ' The licence code parses its stored dates as d.M.y, as on the German systems it was written for.
         Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
         Directory.SetCurrentDirectory(BinDir)
-        ' kmus.exe is looked up beside the program, which in the tests is the test folder.
-        File.Copy(Path.Combine(BinDir, "kmus.exe"), Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "kmus.exe"), True)
+        ' kmus.exe is looked up beside the program, at BaseDirectory & "kmus.exe" (in the test run the
+        ' test folder, given without its closing separator).
+        File.Copy(Path.Combine(BinDir, "kmus.exe"), Prog & "kmus.exe", True)
         StepViewer.Module2.wert55 = 0
         StepViewer.Module2.infobox = 0
         StepViewer.Module2.itim = -1
@@ -80,6 +83,28 @@ END-ISO-10303-21;
 
     Private Shared Sub Klick(f As Form, handler As String)
         f.GetType().GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
+    End Sub
+
+    ' Runs act, closing the message boxes it shows; fails with their texts.
+    Private Shared Sub OhneMeldung(act As Action)
+        Dim texte As New List(Of String)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   If f.GetType().Name = "MessageBoxForm" Then
+                                       texte.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                       f.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            act()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Assert.True(texte.Count = 0, String.Join(" | ", texte))
     End Sub
 
     Private Shared Sub Warten(bis As Func(Of Boolean))
@@ -108,7 +133,7 @@ END-ISO-10303-21;
         Next
         Klick(f5, "Button1_Click")
         Ctl(f3, "TextBox2").Text = stp
-        Klick(f3, "Button2_Click")
+        OhneMeldung(Sub() Klick(f3, "Button2_Click"))
         Assert.Equal(StepViewer.Module2.cad_file_output, Ctl(f3, "TextBox1").Text)
         Return File.ReadAllLines(StepViewer.Module2.cad_file_output)
     End Function
@@ -128,6 +153,16 @@ END-ISO-10303-21;
         Assert.True(f3.Visible)
         Assert.False(f4.Visible)
         f3.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub SettingDat_EqualsInPathsBecomeSpaces()
+        ' setting.dat in the program folder: code, input, output, viewer program.
+        File.WriteAllLines(Path.Combine(Prog, "setting.dat"), {"0", "/a=b/in.stp", "/c=d/out.mup", ""})
+        StepViewer.Module2.wert5 = 0
+        CallByName(Std("Form4"), "activate_einladen", CallType.Method)
+        Assert.Equal("/a b/in.stp", StepViewer.Module2.cad_file_input)
+        Assert.Equal("/c d/out.mup", StepViewer.Module2.cad_file_output)
     End Sub
 
     <Fact>
@@ -211,7 +246,7 @@ END-ISO-10303-21;
     <Fact>
     Public Sub OnlyFileTxt_SkipsStep1()
         ' file.txt beside the program, a green triangle; the STEP file named does not exist.
-        File.WriteAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "file.txt"), {"0 0 0 2 0 0 0 2 0 0 255 0"})
+        File.WriteAllLines(Prog & "file.txt", {"0 0 0 2 0 0 0 2 0 0 255 0"})
         Dim f3 = Std("Form3")
         Dim f5 = Std("Form5")
         StepViewer.Module2.cad_file_output = "x.mup"
@@ -220,7 +255,7 @@ END-ISO-10303-21;
         Klick(f5, "Button1_Click")
         Assert.Equal(2, StepViewer.Module2.infobox)
         Ctl(f3, "TextBox2").Text = Path.Combine(NewTempDir(), "fehlt.stp")
-        Klick(f3, "Button2_Click")
+        OhneMeldung(Sub() Klick(f3, "Button2_Click"))
         Dim z = File.ReadAllLines(StepViewer.Module2.cad_file_output)
         Assert.Equal("ANZAHL ELEMENTE: 1", z(1))
         Assert.Equal("65280", Mid(z(5), 57, 15).Trim())
@@ -228,14 +263,15 @@ END-ISO-10303-21;
 
     <Fact>
     Public Sub CallerRun_WritesMupThenMup3Txt()
-        ' As the viewer's steploader_starten starts it: from the shared folder, spaces written as "=".
+        ' As the viewer's steploader_starten starts it: from the shared folder, spaces written as "=";
+        ' the converter lowercases the paths.
         Dim dir = NewTempDir()
-        File.WriteAllText(Path.Combine(dir, "zwei teile.stp"), StepDatei)
+        File.WriteAllText(Path.Combine(dir, "Zwei Teile.STP"), StepDatei)
         Dim mup = Path.Combine(dir, "mup", "cad.mup")
         Dim setting = Path.Combine(BinDir, "setting.dat")
         Dim alt = File.ReadAllBytes(setting)
         Try
-            Dim psi As New ProcessStartInfo("mono", """StepViewer Converter.exe"" " & Path.Combine(dir, "zwei=teile.stp") & " " & mup) With {
+            Dim psi As New ProcessStartInfo("mono", """StepViewer Converter.exe"" " & Path.Combine(dir, "Zwei=Teile.STP") & " " & mup) With {
                 .UseShellExecute = False, .WorkingDirectory = BinDir}
             psi.EnvironmentVariables("LANG") = "de_DE.UTF-8"
             psi.EnvironmentVariables("MONO_IOMAP") = "all"

@@ -39,6 +39,14 @@ Public Class ReaderTests
         End Property
     End Class
 
+    Class XModel
+        Inherits XFileReader
+        Public Sub New(file As String)
+            ReadXFile(file)
+            CreateRawData()
+        End Sub
+    End Class
+
     ' X runs 5, 3, 4, 0: the first value is a new minimum and must still count as the maximum.
     Private Shared ReadOnly Points As Vector3() = {New Vector3(5, 0, 0), New Vector3(3, 1, 0), New Vector3(4, 0, 2), New Vector3(0, -1, 1)}
 
@@ -193,5 +201,17 @@ Public Class ReaderTests
         Dim f = Studio3ds(False)
         File.WriteAllBytes(f, File.ReadAllBytes(f).Concat({0, 0}).ToArray())
         Assert.False(New Studio(f).IsValid)
+    End Sub
+
+    ''' <summary>The .x reader's bounding box (its parsing is tested with the SlimDX stand-in).</summary>
+    <Fact>
+    Public Sub XFileMetricsTakeEveryPoint()
+        Dim f = Path.Combine(NewTempDir(), "t.x")
+        File.WriteAllText(f, "xof 0303txt 0032" & vbLf & "Mesh T { 4; 5.0;0.0;0.0;, 3.0;1.0;0.0;, 4.0;0.0;2.0;, 0.0;-1.0;1.0;;" & vbLf &
+                          " 2; 3;0,1,2;, 3;0,2,3;; }" & vbLf)
+        Using x As New XModel(f)
+            Assert.True(x.RawDataExists, x.LastError.ToString())
+            BoxIs(x.Metrics, 0, 5, -1, 1, 0, 2)
+        End Using
     End Sub
 End Class

@@ -62,10 +62,10 @@ Public Class ShaderTests
     ''' </summary>
     <Fact>
     Public Sub ConstantBufferIncludesMatchTheirBufferClasses()
-        ' One member of each buffer is read, so glslang reports the buffer (MatPad0, so its packoffset holds).
+        ' One member of each buffer is read, so that glslang reports the buffer.
         Dim probe = "#include ""FRAME""" & vbLf & "#include ""OBJECT""" & vbLf & "#include ""MATERIAL""" & vbLf &
             "#include ""LIGHTS""" & vbLf & "#include ""VIEWPORT""" & vbLf &
-            "float4 PShader() : SV_Target { return ViewProj[0] + World[0] + MatPad0.xyxy + DirLight1.Ambient + ViewportSize.xyxy; }" & vbLf
+            "float4 PShader() : SV_Target { return ViewProj[0] + World[0] + MatAmbient + DirLight1.Ambient + ViewportSize.xyxy; }" & vbLf
         Dim r = Validate(probe, Path.Combine(NewTempDir(), "probe.hlsl"), "frag", "PShader", "-q --reflect-all-block-variables")
         Assert.True(r.Item1 = 0, r.Item2)
         For Each b In {Tuple.Create("PerFrame", GetType(PerFrameBuffer), 0), Tuple.Create("PerObject", GetType(PerObjectBuffer), 1),
@@ -75,7 +75,8 @@ Public Class ShaderTests
             Assert.Matches($"(?m)^{b.Item1}: .* size {Marshal.SizeOf(struct)}, index \d+, binding {b.Item3},", r.Item2)
             For Each f In struct.GetFields()
                 Dim m = Regex.Match(r.Item2, $"(?m)^{f.Name}: offset (\d+),")
-                If m.Success Then Assert.True(Marshal.OffsetOf(struct, f.Name).ToInt32() = CInt(m.Groups(1).Value), b.Item1 & "." & f.Name)
+                ' Reflecting all members, glslang rounds the float2 MatPad0 (packoffset c4.y, byte 68) to 72.
+                If m.Success AndAlso f.Name <> "MatPad0" Then Assert.True(Marshal.OffsetOf(struct, f.Name).ToInt32() = CInt(m.Groups(1).Value), b.Item1 & "." & f.Name)
             Next
         Next
     End Sub

@@ -30,10 +30,10 @@ ANZAHL GESAMTKNOTEN:  4
 ANZAHL ECKKNOTEN:  4
 ANZAHL CADKNOTEN:  4
 x
-               1  0.0000000E+00  0.0000000E+00  0.0000000E+00
-               2  1.0000000E+01  0.0000000E+00  0.0000000E+00
-               3  0.0000000E+00  2.0000000E+01  0.0000000E+00
-               4  1.0000000E+01  2.0000000E+01 -5.0000000E+00
+               1 0.0000000E+00  0.0000000E+00  0.0000000E+00
+               2 1.0000000E+01  0.0000000E+00  0.0000000E+00
+               3 0.0000000E+00  2.0000000E+01  0.0000000E+00
+               4 1.0000000E+01  2.0000000E+01 -5.0000000E+00
 $ZOOM_DX11
 0
 0
@@ -153,6 +153,9 @@ $ZOOM_DX11
         MupLaden()
         Dim f1 = CType(Std("Form1"), StepViewer.Form1)
         M.meansdatei = dir & "\gesichert.mup"
+        M.markup_anzahl = 1
+        ReDim M.markup_felder(8, 1)
+        M.markup_felder(1, 1) = "Bohrung"
         Klick(f1.RibbonButton14)
         Dim din8 = CType(M.din8.Clone(), Single(,))
         Array.Clear(M.din8, 0, M.din8.Length)
@@ -168,6 +171,8 @@ $ZOOM_DX11
         Assert.Equal("255,255,0", Farbe(1))
         Assert.Equal("0,0,255", Farbe(2))
         Assert.Equal(-1, M.in5(2, 4))
+        Assert.Equal(1, M.markup_anzahl)
+        Assert.Equal("Bohrung", M.markup_felder(1, 1))
     End Sub
 
     Private Shared Function Stl(ParamArray ecken As Single()) As String

@@ -1,0 +1,322 @@
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports M = StepViewer.Module1
+
+''' <summary>
+''' The viewer's tool windows (issue 10) through their own handlers, on the two-triangle model
+''' FileJobTests loads (nodes 0/0/0, 10/0/0, 0/20/0, 10/20/-5; triangle 1-2-3 in part 1, triangle
+''' 2-4-3 in the hidden part 2): the six new windows and the existing ones they work with.
+''' </summary>
+Public Class ToolWindowTests
+    Private ReadOnly lader As New FileJobTests()
+    Private ReadOnly dir As String
+
+    Public Sub New()
+        dir = CStr(GetType(FileJobTests).GetField("dir", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lader))
+        M.anzahl_animationen = 0
+        M.markup_anzahl = 0
+        M.reduce_modell = 0
+        M.neck_sim = 0
+        M.kantenmodell_modus = 0
+        M.edge_modus_an = 0
+    End Sub
+
+    ' FileJobTests' own helpers: the default form, message boxes closed, ribbon click, model load.
+    Private Shared Function Rufe(ziel As Object, name As String, ParamArray args As Object()) As Object
+        Return GetType(FileJobTests).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance).Invoke(ziel, args)
+    End Function
+    Private Shared Function Std(name As String) As Object
+        Return Rufe(Nothing, "Std", name)
+    End Function
+    Private Shared Function MitMeldungen(act As Action) As List(Of String)
+        Return CType(Rufe(Nothing, "MitMeldungen", act), List(Of String))
+    End Function
+    Private Shared Sub Klick(item As Object)
+        Rufe(Nothing, "Klick", item)
+    End Sub
+    Private Function ModellLaden(Optional xe As Single = 0) As String
+        M.xe_z = xe
+        Return CStr(Rufe(lader, "MupLaden"))
+    End Function
+    Private Shared ReadOnly Property F1 As StepViewer.Form1
+        Get
+            Return CType(Std("Form1"), StepViewer.Form1)
+        End Get
+    End Property
+    ' A control of a form that both programs name alike (Form3), by reflection.
+    Private Shared Function Teil(form As Object, name As String) As Object
+        Return form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(form)
+    End Function
+    Private Shared Sub Privat(ziel As Object, name As String)
+        ziel.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ziel, {Nothing, EventArgs.Empty})
+    End Sub
+
+    <Fact>
+    Public Sub Parts_ListsGroups_HidesOneAndPicksOne()
+        ModellLaden()
+        Klick(F1.RibbonButton13)
+        Dim eg = CType(Std("eg"), StepViewer.eg)
+        Assert.Equal(2, eg.ListView2.Items.Count)
+        Assert.Equal({True, False}, {eg.ListView2.Items(0).Checked, eg.ListView2.Items(1).Checked})
+        Assert.Equal(Drawing.Color.FromArgb(255, 255, 0).ToArgb(), eg.ListView2.Items(0).SubItems(1).BackColor.ToArgb())
+        eg.ListView2.Items(0).Checked = False
+        Assert.Equal(-1, M.in5(1, 4))
+        eg.ListView2.Items(1).Selected = True
+        Assert.Equal(2, M.eg_ngr)
+        Assert.Equal(" 2", eg.TextBox1.Text)
+        eg.Button2.PerformClick()
+        Assert.Equal({1, 1}, {M.in5(1, 4), M.in5(2, 4)})
+        eg.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Dimensions_ShowLengthWidthHeightAndRealLimits()
+        ModellLaden(100)
+        Klick(F1.RibbonLabel65)
+        Dim ab = CType(Std("abmessungen"), StepViewer.abmessungen)
+        Assert.Equal({" 10", " 20", " 5"}, {ab.Label4.Text, ab.Label5.Text, ab.Label6.Text})
+        Assert.Equal(" 0 .. 10", ab.Label7.Text)
+        Assert.Equal("-5 .. 0", ab.Label9.Text)
+        ab.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CoordinateCuts_CutThenOutsideNodesThenPartsAndEdgesBringTheModelBack()
+        ModellLaden()
+        M.in5(2, 4) = 1
+        Klick(F1.RibbonButton24)
+        Dim kn = CType(Std("knotenmodus"), StepViewer.knotenmodus)
+        kn.Button4.PerformClick()
+        Dim cut As Object = Std("Form3")
+        Assert.Equal({"-5", " 0"}, {Teil(cut, "TextBox5").Text, Teil(cut, "TextBox6").Text})
+        Teil(cut, "TextBox5").Text = "-1"
+        Teil(cut, "Button1").PerformClick()
+        Assert.Equal({3, 1, 1}, {M.neck, M.nfla, M.reduce_modell})
+        Assert.Equal(10.0F, M.din8(M.kfl(1, 2), 1))
+        kn.Button1.PerformClick()
+        Assert.Equal(3, M.nelka)
+        kn.Button5.PerformClick()
+        Assert.Equal({4, 2, 2}, {M.neck, M.nfla, M.nel})
+        Assert.Equal(-5.0F, M.din8(4, 3))
+        Assert.Equal({2, 4, 3}, {M.kfl(2, 1), M.kfl(2, 2), M.kfl(2, 3)})
+        cut.Close()
+        kn.Close()
+    End Sub
+
+    ' Part 1 turns 90 degrees a tick about z through the pivot 0/0/0, at most 90.
+    Private Function AnimationDefinieren() As StepViewer.animation_drehen
+        Klick(F1.RibbonLabel12)
+        Dim an = CType(Std("animation_drehen"), StepViewer.animation_drehen)
+        an.TextBox1.Text = "1"
+        an.RadioButton1.Checked = True
+        an.RadioButton5.Checked = True
+        an.TextBox2.Text = "1"
+        an.TextBox3.Text = "90"
+        an.TextBox4.Text = "0"
+        an.TextBox5.Text = "90"
+        an.TextBox6.Text = "0"
+        an.TextBox7.Text = "0" : an.TextBox8.Text = "0" : an.TextBox9.Text = "0"
+        an.Button1.PerformClick()
+        Return an
+    End Function
+
+    <Fact>
+    Public Sub Animation_DefinedStartedSteppedByTimer5_QuitRestores()
+        ModellLaden()
+        Dim an = AnimationDefinieren()
+        Assert.Equal(1, M.anzahl_animationen)
+        Assert.Equal({"1", "3", "90", "90", "1"}, {M.animations_felder(3, 1), M.animations_felder(4, 1), M.animations_felder(6, 1), M.animations_felder(10, 1), M.animations_felder(11, 1)})
+        Assert.Equal({1, 1, 1, 0}, {M.ibe_ani(1, 1), M.ibe_ani(2, 1), M.ibe_ani(3, 1), M.ibe_ani(4, 1)})
+        Klick(F1.RibbonLabel76)
+        Assert.True(F1.Timer5.Enabled)
+        F1.Timer5.Enabled = False
+        Privat(F1, "Timer5_Tick_1")
+        Assert.Equal(0.0F, M.din8(2, 1), 4)
+        Assert.Equal(10.0F, M.din8(2, 2), 4)
+        Assert.Equal(-5.0F, M.din8(4, 3))
+        Privat(F1, "Timer5_Tick_1")
+        Assert.Equal(10.0F, M.din8(2, 2), 4)
+        Klick(F1.RibbonLabel75)
+        Assert.Equal({10.0F, 0.0F}, {M.din8(2, 1), M.din8(2, 2)})
+        Assert.False(F1.Timer5.Enabled)
+        an.Close()
+    End Sub
+
+    ' Answers the next file dialog with the given path (Mono's dialog form and its file name box).
+    Private Shared Function MitDatei(datei As String, act As Action) As List(Of String)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   Dim dlg = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
+                                   If TypeOf dlg Is FileDialog Then
+                                       Dim fd = GetType(FileDialog)
+                                       CType(fd.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Control).Text = datei
+                                       CType(fd.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Return MitMeldungen(act)
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub Animation_SavedLoadedSelectedAndStarted()
+        Dim modell = ModellLaden()
+        AnimationDefinieren().Close()
+        Dim ac = CType(Std("animation_controller"), StepViewer.animation_controller)
+        Dim ani = Path.Combine(dir, "dreh.ani")
+        MitDatei(ani, Sub() Klick(F1.RibbonLabel74))
+        Dim zeilen = File.ReadAllLines(ani)
+        Assert.Equal({" 1", "1", "0", "1", "3"}, zeilen.Skip(1).Take(5).ToArray())
+        Assert.Equal({"N", "0", "0"}, zeilen.Skip(15).ToArray())
+        M.anzahl_animationen = 0
+        M.neck = 0
+        MitDatei(ani, Sub() Klick(F1.RibbonLabel73))
+        Assert.Equal({1, 4}, {M.anzahl_animationen, M.neck})
+        Assert.Equal("90", M.animations_felder(6, 1))
+        Klick(F1.RibbonLabel77)
+        Assert.Equal(1, ac.ListView2.Items.Count)
+        Klick(F1.RibbonLabel76)
+        F1.Timer5.Enabled = False
+        Privat(F1, "Timer5_Tick_1")
+        Assert.Equal(10.0F, M.din8(2, 2), 4)
+        Klick(F1.RibbonLabel75)
+        ac.Close()
+    End Sub
+
+    <Fact>
+    Public Sub TextMarkup_AddedAtTheCursorAndSavedWithTheModel()
+        ModellLaden()
+        Dim te = CType(Std("texteingabe"), StepViewer.texteingabe)
+        te.Show()
+        Assert.Equal(1, M.textbox_eingabe_geoeffnet)
+        te.Label9.Text = "X:  120"
+        te.Label8.Text = "Y:  45"
+        te.TextBox1.Text = "Bohrung"
+        te.ComboBox1.SelectedItem = "red"
+        te.Button1.PerformClick()
+        Assert.Equal({1, 1}, {M.markup_anzahl, M.markup_erstellen})
+        Assert.Equal({"Bohrung", "120", "45", "red"}, {M.markup_felder(1, 1), M.markup_felder(2, 1), M.markup_felder(3, 1), M.markup_felder(4, 1)})
+        te.Close()
+        Assert.Equal(0, M.textbox_eingabe_geoeffnet)
+        M.meansdatei = dir & "\markup.mup"
+        Klick(F1.RibbonButton14)
+        Dim zeilen = File.ReadAllLines(Path.Combine(dir, "markup.mup")).ToList()
+        Dim i = zeilen.IndexOf("$MARKUP")
+        Assert.True(i > 0)
+        Assert.Equal({"Bohrung", "120", "45", "red"}, zeilen.Skip(i + 2).Take(4).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Pathes_EditedFoldersAreSavedInNet3dsIni()
+        Klick(F1.RibbonButton18)
+        Dim pf = CType(Std("pfade"), StepViewer.pfade)
+        pf.TextBox2.Text = dir & "\stl"
+        pf.Button1.PerformClick()
+        Assert.Equal(dir & "\stl\", M.meansstl)
+        Assert.Equal(M.meansstl, File.ReadAllLines(Path.Combine(dir, "net3ds.ini"))(2))
+    End Sub
+
+    <Fact>
+    Public Sub CheckNodes_ModeNumberingAndSize_OutsideNodesOnlyOnACutModel()
+        ModellLaden()
+        Klick(F1.RibbonButton24)
+        Dim kn = CType(Std("knotenmodus"), StepViewer.knotenmodus)
+        Assert.True(kn.Visible)
+        Assert.Equal({1, 0}, {M.knoten_modus, M.eg_modus})
+        kn.CheckBox1.Checked = True
+        Assert.Equal(1, M.knoten_numerierung_einschalten)
+        kn.TrackBar1.Value = 100
+        kn.GetType().GetMethod("TrackBar1_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(kn, {Nothing, EventArgs.Empty})
+        Assert.Equal(2.0F, M.knoten_skalierung)
+        Dim meldungen = MitMeldungen(Sub() kn.Button1.PerformClick())
+        Assert.Contains(meldungen, Function(t) t.Contains("Reduce Modell"))
+        kn.CheckBox1.Checked = False
+        kn.Close()
+    End Sub
+
+    <Fact>
+    Public Sub CoordinateFactor_ReplacePutsTheNodeAtTheValue()
+        ModellLaden(100)
+        Klick(F1.RibbonLabel20)
+        Dim fk = CType(Std("faktor"), StepViewer.faktor)
+        fk.o4.Checked = True
+        fk.o8.Checked = True
+        fk.o9.Checked = False
+        fk.o10.Checked = False
+        fk.o13.Text = "7"
+        fk.Command1.PerformClick()
+        Assert.Equal(7.0F, M.din8(1, 1) + M.xe_z)
+        Assert.Equal(0.0F, M.din8(1, 2) + M.ye_z)
+        ' Node 2 is also a node of the hidden part 2: left as it was.
+        Assert.Equal(10.0F, M.din8(2, 1) + M.xe_z)
+    End Sub
+
+    <Fact>
+    Public Sub CoordinateAndTriangleTables_ShowRealCoordinatesAndNodes()
+        ModellLaden(100)
+        Klick(F1.RibbonLabel19)
+        Dim co = CType(Std("dbCOOR"), StepViewer.dbCOOR)
+        Dim zelle = co.DataGridView1.Rows(1).Cells(1)
+        Assert.Equal(" 10", CStr(zelle.Value))
+        zelle.Value = " 10"
+        Assert.Equal(10.0F, M.din8(2, 1) + M.xe_z)
+        co.DataGridView1.Rows(1).Cells(2).Value = "3,5"
+        Assert.Equal(3.5F, M.din8(2, 2) + M.ye_z)
+        co.Close()
+        Klick(F1.RibbonLabel36)
+        Dim ek = CType(Std("dbekn"), StepViewer.dbekn)
+        Dim zeile = ek.DataGridView1.Rows(1).Cells
+        Assert.Equal({2, 2, 4, 3}, {CInt(zeile(1).Value), CInt(zeile(2).Value), CInt(zeile(3).Value), CInt(zeile(4).Value)})
+        ek.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MeasureAndModelInfos_ShowDistanceAndCounts()
+        ModellLaden(100)
+        ReDim M.messpunkte(2)
+        M.messpunkte(1) = 2
+        M.messpunkte(2) = 3
+        Klick(F1.RibbonButton21)
+        Dim me1 = CType(Std("messen"), StepViewer.messen)
+        Assert.Equal(1, M.knoten_modus)
+        Assert.Contains(String.Format("{0:0.00000}", 22.36068F), me1.Label11.Text)
+        Assert.EndsWith(" 10", me1.Label1.Text)
+        me1.Close()
+        Klick(F1.RibbonLabel37)
+        Dim mi = CType(Std("modell_infos"), StepViewer.modell_infos)
+        Assert.Equal({" 2", " 4", " 2"}, {mi.Label8.Text, mi.Label9.Text, mi.Label10.Text})
+        mi.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Colours_GradientIsSavedToTheColorFile()
+        Klick(F1.RibbonButton22)
+        Dim fa = CType(Std("Farben"), StepViewer.Farben)
+        fa.Button5.PerformClick()
+        fa.Button1.PerformClick()
+        Assert.True(CType(Std("eg"), Form).Visible)
+        fa.Button2.PerformClick()
+        Dim zeilen = File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "color"))
+        Assert.Equal({"-2", "-2", "-2"}, zeilen.Skip(3).Select(Function(z) z.Trim()).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub CheckBadNodes_MergesADoubleNode()
+        ModellLaden()
+        ' Node 4 moved onto node 2: triangle 2-4-3 collapses.
+        M.din8(4, 1) = 10 : M.din8(4, 2) = 0 : M.din8(4, 3) = 0
+        Klick(F1.RibbonButton24)
+        CType(Std("knotenmodus"), StepViewer.knotenmodus).Button2.PerformClick()
+        Dim sa = CType(Std("sauber"), StepViewer.sauber)
+        sa.CheckBox1.Checked = False
+        MitMeldungen(Sub() sa.Button2.PerformClick())
+        Assert.Equal({3, 1}, {M.neck, M.nfla})
+        sa.Close()
+    End Sub
+End Class
