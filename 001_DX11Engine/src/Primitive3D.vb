@@ -114,64 +114,39 @@ Public MustInherit Class Primitive3D
             Next
         End If
 
-        If Not CreateVertexBuffer(vertices) Then Return
-        CreateIndexBuffer(indices)
+        _VertexBuffer = CreateBuffer(vertices, BindFlags.VertexBuffer, EngineResult.VertexBufferCreationFailed)
+        If _VertexBuffer Is Nothing Then Return
+        _IndexLength = indices.Length
+        _IndexBuffer = CreateBuffer(indices, BindFlags.IndexBuffer, EngineResult.IndexBufferCreationFailed)
     End Sub
 
-    Private Function CreateVertexBuffer(vertices() As CustomVertex.PositionNormal) As Boolean
+    ''' <summary>
+    ''' A buffer holding the items, bound as bindFlags (indices are written as 32-bit values);
+    ''' Nothing, with LastError set to failure, if it cannot be made.
+    ''' </summary>
+    Private Function CreateBuffer(Of T As Structure)(items() As T, bindFlags As BindFlags, failure As EngineResult) As Buffer
         Dim bufferDesc As BufferDescription
-        Dim nBytes As Long = vertices.Length * Marshal.SizeOf(Of CustomVertex.PositionNormal)()
+        Dim nBytes As Long = items.Length * Marshal.SizeOf(Of T)()
         Dim stream As DataStream = Nothing
         bufferDesc = New BufferDescription()
         bufferDesc.SizeInBytes = nBytes
         bufferDesc.Usage = ResourceUsage.Default
-        bufferDesc.BindFlags = BindFlags.VertexBuffer
+        bufferDesc.BindFlags = bindFlags
         bufferDesc.CpuAccessFlags = CpuAccessFlags.None
         bufferDesc.OptionFlags = ResourceOptionFlags.None
         Try
             stream = New DataStream(nBytes, True, True)
             stream.Position = 0
-            For Each vertex As CustomVertex.PositionNormal In vertices
-                stream.Write(Of CustomVertex.PositionNormal)(vertex)
+            For Each item As T In items
+                stream.Write(Of T)(item)
             Next
             stream.Position = 0
-            _VertexBuffer = New Buffer(_D3D11Device, stream, bufferDesc)
+            CreateBuffer = New Buffer(_D3D11Device, stream, bufferDesc)
             stream.Close()
-            Return (True)
         Catch ex As Exception
-            _LastError = EngineResult.VertexBufferCreationFailed
-            Console.WriteLine("Primitive3D.CreateVertexBuffer: Error: " & ex.ToString())
-            Return (False)
-        Finally
-            If stream IsNot Nothing Then stream.Dispose()
-        End Try
-    End Function
-
-    Private Function CreateIndexBuffer(indices() As Integer) As Boolean
-        Dim bufferDesc As BufferDescription
-        _IndexLength = indices.Length
-        Dim nBytes As Long = _IndexLength * Marshal.SizeOf(Of UInteger)()
-        Dim stream As DataStream = Nothing
-        bufferDesc = New BufferDescription()
-        bufferDesc.SizeInBytes = nBytes
-        bufferDesc.Usage = ResourceUsage.Default
-        bufferDesc.BindFlags = BindFlags.IndexBuffer
-        bufferDesc.CpuAccessFlags = CpuAccessFlags.None
-        bufferDesc.OptionFlags = ResourceOptionFlags.None
-        Try
-            stream = New DataStream(nBytes, True, True)
-            stream.Position = 0
-            For Each index As Integer In indices
-                stream.Write(Of UInteger)(CUInt(index))
-            Next
-            stream.Position = 0
-            _IndexBuffer = New Buffer(_D3D11Device, stream, bufferDesc)
-            stream.Close()
-            Return (True)
-        Catch ex As Exception
-            _LastError = EngineResult.IndexBufferCreationFailed
-            Console.WriteLine("Primitive3D.CreateIndexBuffer: Error: " & ex.ToString())
-            Return (False)
+            _LastError = failure
+            Console.WriteLine("Primitive3D.CreateBuffer: Error: " & ex.ToString())
+            Return Nothing
         Finally
             If stream IsNot Nothing Then stream.Dispose()
         End Try

@@ -21,8 +21,10 @@ Partial Public Class Form1
     ''' files, and saves the first view as the main view.
     ''' </summary>
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The view slots, the preset code, the measuring points, the five recent files, and the
-        ' edge lines and marked edges up to the model limits.
+        ' The view slots, the preset code, the measuring points, the five recent files, the fields
+        ' of 20 animations (Animation > Load reads into them), and the edge lines and marked edges
+        ' up to the model limits.
+        ReDim animations_felder(15, 20)
         ReDim gedrehte_ansicht(28)
         ReDim data1(1, 1)
         ReDim messpunkte(2)

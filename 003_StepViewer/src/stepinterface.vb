@@ -93,7 +93,8 @@ Public Class stepinterface
             .FileName = "StepViewer Converter.exe"
             .UseShellExecute = True
             .Verb = "open"
-            .Arguments = filesave20 + " " + verzeichnis1
+            ' Each path is quoted: outside quotes Mono's argument parsing takes a backslash as escape.
+            .Arguments = """" + filesave20 + """ """ + verzeichnis1 + """"
             .WindowStyle = ProcessWindowStyle.Normal
         End With
         proc.Start()

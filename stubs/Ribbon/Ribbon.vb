@@ -30,11 +30,30 @@ Namespace System.Windows.Forms
         Inherits List(Of RibbonTab)
     End Class
 
+    ''' <summary>What items, panels and tabs share: a Text, brought onto their controls by Zeigen.</summary>
+    Public MustInherit Class RibbonMitText
+        Private _text As String = ""
+
+        Public Property Text As String
+            Get
+                Return _text
+            End Get
+            Set(value As String)
+                _text = If(value, "")
+                Zeigen()
+            End Set
+        End Property
+
+        ' Brings Text, Checked... set by code onto the controls.
+        Friend Overridable Sub Zeigen()
+        End Sub
+    End Class
+
     ''' <summary>The part common to all items: Text, Checked, Click...</summary>
     Public MustInherit Class RibbonItem
+        Inherits RibbonMitText
         Public Event Click As EventHandler
 
-        Private _text As String = ""
         Private _checked As Boolean
 
         Public Property Value As String
@@ -46,16 +65,6 @@ Namespace System.Windows.Forms
         Friend Ansicht As Zeile
         Friend Panel As RibbonPanel
         Friend Ribbon As Ribbon
-
-        Public Property Text As String
-            Get
-                Return _text
-            End Get
-            Set(value As String)
-                _text = If(value, "")
-                Zeigen()
-            End Set
-        End Property
 
         Public Property Checked As Boolean
             Get
@@ -80,10 +89,6 @@ Namespace System.Windows.Forms
 
         ' Builds the controls that show the item (in a Zeile).
         Friend MustOverride Sub Erzeugen(z As Zeile)
-
-        ' Brings Text, Checked... set by code onto the controls.
-        Friend Overridable Sub Zeigen()
-        End Sub
 
         Friend Function Schrift() As Font
             If Ribbon IsNot Nothing Then Return Ribbon.Font
@@ -303,7 +308,7 @@ Namespace System.Windows.Forms
     End Class
 
     Public Class RibbonPanel
-        Private _text As String = ""
+        Inherits RibbonMitText
 
         Public ReadOnly Property Items As RibbonItemCollection = New RibbonItemCollection()
 
@@ -311,17 +316,11 @@ Namespace System.Windows.Forms
         Friend Gruppe As Panel
         Friend Titel As Label
 
-        Public Property Text As String
-            Get
-                Return _text
-            End Get
-            Set(value As String)
-                _text = If(value, "")
-                If Titel Is Nothing Then Exit Property
-                Titel.Text = _text
-                Nachziehen()
-            End Set
-        End Property
+        Friend Overrides Sub Zeigen()
+            If Titel Is Nothing Then Exit Sub
+            Titel.Text = Text
+            Nachziehen()
+        End Sub
 
         Friend Sub Nachziehen()
             If Tab IsNot Nothing AndAlso Tab.Ribbon IsNot Nothing Then Tab.Ribbon.Anordnen(Tab)
@@ -348,14 +347,14 @@ Namespace System.Windows.Forms
                 spalte = Math.Max(spalte, it.Ansicht.Width)
                 y += Ribbon.ZeileH : n += 1
             Next
-            Dim breite As Integer = Math.Max(x + spalte + 4, TextRenderer.MeasureText(_text, Gruppe.Font).Width + 12)
+            Dim breite As Integer = Math.Max(x + spalte + 4, TextRenderer.MeasureText(Text, Gruppe.Font).Width + 12)
             Titel.SetBounds(0, h - TitelH - 2, breite - 2, TitelH)
             Return breite
         End Function
     End Class
 
     Public Class RibbonTab
-        Private _text As String = ""
+        Inherits RibbonMitText
 
         Public ReadOnly Property Panels As RibbonPanelCollection = New RibbonPanelCollection()
 
@@ -363,15 +362,9 @@ Namespace System.Windows.Forms
         Friend Kopf As RadioButton
         Friend Seite As Panel
 
-        Public Property Text As String
-            Get
-                Return _text
-            End Get
-            Set(value As String)
-                _text = If(value, "")
-                If Kopf IsNot Nothing Then Kopf.Text = _text
-            End Set
-        End Property
+        Friend Overrides Sub Zeigen()
+            If Kopf IsNot Nothing Then Kopf.Text = Text
+        End Sub
     End Class
 
     Public Class RibbonQuickAccessToolbar

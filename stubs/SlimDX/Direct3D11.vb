@@ -129,8 +129,8 @@ Namespace SlimDX.Direct3D11
     Public Class DeviceContext
         Inherits ComObject
         Public ReadOnly Property InputAssembler As New InputAssemblerWrapper
-        Public ReadOnly Property VertexShader As New VertexShaderWrapper
-        Public ReadOnly Property GeometryShader As New GeometryShaderWrapper
+        Public ReadOnly Property VertexShader As New ShaderStageWrapper(Of VertexShader)
+        Public ReadOnly Property GeometryShader As New ShaderStageWrapper(Of GeometryShader)
         Public ReadOnly Property PixelShader As New PixelShaderWrapper
         Public ReadOnly Property Rasterizer As New RasterizerWrapper
         Public ReadOnly Property OutputMerger As New OutputMergerWrapper
@@ -162,25 +162,16 @@ Namespace SlimDX.Direct3D11
         End Sub
     End Class
 
-    Public Class VertexShaderWrapper
-        Public Sub [Set](shader As VertexShader)
-        End Sub
-        Public Sub SetConstantBuffer(constantBuffer As Buffer, slot As Integer)
-        End Sub
-    End Class
-
-    Public Class GeometryShaderWrapper
-        Public Sub [Set](shader As GeometryShader)
+    ''' <summary>A shader stage of the context (vertex, geometry, pixel): its shader and constant buffers.</summary>
+    Public Class ShaderStageWrapper(Of TShader)
+        Public Sub [Set](shader As TShader)
         End Sub
         Public Sub SetConstantBuffer(constantBuffer As Buffer, slot As Integer)
         End Sub
     End Class
 
     Public Class PixelShaderWrapper
-        Public Sub [Set](shader As PixelShader)
-        End Sub
-        Public Sub SetConstantBuffer(constantBuffer As Buffer, slot As Integer)
-        End Sub
+        Inherits ShaderStageWrapper(Of PixelShader)
         Public Sub SetSampler(sampler As SamplerState, slot As Integer)
         End Sub
         Public Sub SetShaderResource(resourceView As ShaderResourceView, slot As Integer)

@@ -181,21 +181,12 @@ Namespace SlimDX.Direct3D9
         Public Property SizeInBytes As Integer
     End Structure
 
-    Public Class VertexBuffer
+    ''' <summary>A mesh's vertex or index buffer: its description and its bytes.</summary>
+    Public Class MeshBuffer(Of TDescription)
         Inherits ComObject
-        Public ReadOnly Property Description As VertexBufferDescription
+        Public ReadOnly Property Description As TDescription
         Friend ReadOnly Bytes As Byte()
-        Friend Sub New(description As VertexBufferDescription, bytes As Byte())
-            _Description = description
-            Me.Bytes = bytes
-        End Sub
-    End Class
-
-    Public Class IndexBuffer
-        Inherits ComObject
-        Public ReadOnly Property Description As IndexBufferDescription
-        Friend ReadOnly Bytes As Byte()
-        Friend Sub New(description As IndexBufferDescription, bytes As Byte())
+        Friend Sub New(description As TDescription, bytes As Byte())
             _Description = description
             Me.Bytes = bytes
         End Sub
@@ -207,8 +198,8 @@ Namespace SlimDX.Direct3D9
         Public ReadOnly Property VertexCount As Integer
         Public ReadOnly Property BytesPerVertex As Integer
         Public ReadOnly Property VertexFormat As VertexFormat
-        Public ReadOnly Property VertexBuffer As VertexBuffer
-        Public ReadOnly Property IndexBuffer As IndexBuffer
+        Public ReadOnly Property VertexBuffer As MeshBuffer(Of VertexBufferDescription)
+        Public ReadOnly Property IndexBuffer As MeshBuffer(Of IndexBufferDescription)
         Private ReadOnly _Declaration As VertexElement()
         Private ReadOnly _AttributeTable As AttributeRange()
 
@@ -220,9 +211,9 @@ Namespace SlimDX.Direct3D9
             _VertexFormat = fvf
             _Declaration = declaration
             _AttributeTable = attributeTable
-            _VertexBuffer = New VertexBuffer(New VertexBufferDescription With {.Format = Format.VertexData, .Type = ResourceType.VertexBuffer,
+            _VertexBuffer = New MeshBuffer(Of VertexBufferDescription)(New VertexBufferDescription With {.Format = Format.VertexData, .Type = ResourceType.VertexBuffer,
                 .Pool = Pool.SystemMemory, .SizeInBytes = vertexBytes.Length, .FVF = fvf}, vertexBytes)
-            _IndexBuffer = New IndexBuffer(New IndexBufferDescription With {.Format = indexFormat, .Type = ResourceType.IndexBuffer,
+            _IndexBuffer = New MeshBuffer(Of IndexBufferDescription)(New IndexBufferDescription With {.Format = indexFormat, .Type = ResourceType.IndexBuffer,
                 .Pool = Pool.SystemMemory, .SizeInBytes = indexBytes.Length}, indexBytes)
         End Sub
 

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
@@ -8,116 +7,7 @@ Imports M = StepViewer.Module1
 ''' export STL, OBJ, DXF; reopen from Last open File; the error paths.
 ''' </summary>
 Public Class FileJobTests
-    Private Shared ReadOnly Viewer As Assembly = GetType(StepViewer.import).Assembly
-    Private ReadOnly dir As String = NewTempDir()
-
-    ' Two triangles on four nodes, group 1 yellow, group 2 (hidden) blue, and a $ZOOM_DX11 block.
-    Private Const Mup As String =
-"$NGR
-ANZAHL ELEMENTE: 2
-ANZAHL ELEMENTGRUPPEN: 2
-x
-x
-     1     6     3    1SHEL3        ISOTROP                    16776960
-     2     6     3   -1SHEL3        ISOTROP                         255
-$EKN
-x
-x
-     1   1      1      2      3
-     2   2      2      4      3
-$COOR
-ANZAHL GESAMTKNOTEN:  4
-ANZAHL ECKKNOTEN:  4
-ANZAHL CADKNOTEN:  4
-x
-               1 0.0000000E+00  0.0000000E+00  0.0000000E+00
-               2 1.0000000E+01  0.0000000E+00  0.0000000E+00
-               3 0.0000000E+00  2.0000000E+01  0.0000000E+00
-               4 1.0000000E+01  2.0000000E+01 -5.0000000E+00
-$ZOOM_DX11
-0
-0
-0
-0
-0
-0
-1
-1
-1
-0
-0
-0
--ENDE-
-"
-
-    Public Sub New()
-        Dim f1 = CType(Std("Form1"), StepViewer.Form1)
-        If Not f1.Visible Then MitMeldungen(Sub() f1.Show())
-        M.netzwerk_path = Path.Combine(dir, "net3ds.ini")
-        M.meansstruktur = dir & "\"
-        M.meansstl = dir & "\"
-        M.meansobj = dir & "\"
-        M.meansdxf = dir & "\"
-        M.xe_z = 0 : M.ye_z = 0 : M.ze_z = 0
-        M.datei_hinzufügen = 0
-    End Sub
-
-    ' The viewer's default form instance (My.Forms.name), the one its own code uses.
-    Private Shared Function Std(name As String) As Object
-        Dim forms = Viewer.GetType("StepViewer.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).GetValue(Nothing)
-        Return forms.GetType().GetProperty(name).GetValue(forms)
-    End Function
-
-    ' Runs act, closing the message boxes it shows; returns their texts.
-    Private Shared Function MitMeldungen(act As Action) As List(Of String)
-        Dim texte As New List(Of String)
-        Dim t As New Timer With {.Interval = 50}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   If f.GetType().Name = "MessageBoxForm" Then
-                                       texte.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                       f.Close()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            act()
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
-        Return texte
-    End Function
-
-    Private Shared Sub Klick(item As Object)
-        item.GetType().GetMethod("Klick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, Nothing)
-    End Sub
-
-    ' The user opens File > Load, picks the format radio, selects the file and clicks Load File.
-    Private Function Laden(datei As String, Optional format As Func(Of StepViewer.import, RadioButton) = Nothing, Optional hinzu As Boolean = False) As List(Of String)
-        Dim imp = CType(Std("import"), StepViewer.import)
-        M.step2stl_umwandeln = 0
-        Return MitMeldungen(Sub()
-                                imp.Show()
-                                If format IsNot Nothing Then format(imp).Checked = True
-                                If hinzu Then imp.RadioButton10.PerformClick()
-                                imp.txtDirectory.Text = dir & "\"
-                                Dim name = Path.GetFileName(datei)
-                                Dim eintrag = imp.lstFiles.Items.Cast(Of Object).FirstOrDefault(Function(x) CStr(x).EndsWith(name))
-                                If eintrag Is Nothing Then eintrag = name : imp.lstFiles.Items.Add(name)
-                                imp.lstFiles.SelectedItem = eintrag
-                                imp.Button1.PerformClick()
-                                If Not imp.IsDisposed Then imp.Close()
-                            End Sub)
-    End Function
-
-    Private Function MupLaden() As String
-        Dim datei = Path.Combine(dir, "teil.mup")
-        File.WriteAllText(datei, Mup)
-        Laden(datei)
-        Return datei
-    End Function
+    Private ReadOnly dir As String = Einrichten()
 
     Private Shared Function Farbe(g As Integer) As String
         Return M.in5(g, 7) & "," & M.in5(g, 8) & "," & M.in5(g, 9)
@@ -125,7 +15,7 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub LoadMup_FillsNodesElementsGroupsAndColours()
-        MupLaden()
+        MupLaden(dir)
         Assert.Equal({4, 2, 2, 2}, {M.neck, M.nel, M.nfla, M.ngrup})
         Assert.Equal(-5.0F, M.din8(4, 3) + M.ze_z)
         Assert.Equal(10.0F, M.din8(2, 1) + M.xe_z)
@@ -140,7 +30,7 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub AddMup_AppendsTheFileAsFurtherGroups()
-        MupLaden()
+        MupLaden(dir)
         Laden(Path.Combine(dir, "teil.mup"), hinzu:=True)
         Assert.Equal({8, 4, 4}, {M.neck, M.nel, M.ngrup})
         Assert.Equal({6, 8, 7}, {M.in7(4, 1), M.in7(4, 2), M.in7(4, 3)})
@@ -150,13 +40,12 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub SaveThenLoad_KeepsNodesElementsGroupsAndColours()
-        MupLaden()
-        Dim f1 = CType(Std("Form1"), StepViewer.Form1)
+        MupLaden(dir)
         M.meansdatei = dir & "\gesichert.mup"
         M.markup_anzahl = 1
         ReDim M.markup_felder(8, 1)
         M.markup_felder(1, 1) = "Bohrung"
-        Klick(f1.RibbonButton14)
+        Klick(F1.RibbonButton14)
         Dim din8 = CType(M.din8.Clone(), Single(,))
         Array.Clear(M.din8, 0, M.din8.Length)
         M.in5(1, 7) = 0
@@ -261,7 +150,7 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub ExportStl_WritesVisibleFacetsAndEndsolid()
-        MupLaden()
+        MupLaden(dir)
         M.in5(2, 4) = 1
         Dim meldungen = Export(Function(f) f.Button2)
         Dim zeilen = File.ReadAllLines(Path.Combine(dir, "file.stl"))
@@ -273,7 +162,7 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub ExportObj_WritesNodesGroupsAndVisibleFaces()
-        MupLaden()
+        MupLaden(dir)
         Export(Function(f) f.Button3)
         Dim zeilen = File.ReadAllLines(Path.Combine(dir, "file.obj"))
         Assert.Equal(4, zeilen.Count(Function(z) z.StartsWith("v ")))
@@ -283,7 +172,7 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub ExportDxf_WritesTablesAndThreeLinesPerTriangle()
-        MupLaden()
+        MupLaden(dir)
         M.in5(2, 4) = 1
         M.kantenmodell_modus = 0
         M.outside_modus = 1
@@ -298,28 +187,26 @@ $ZOOM_DX11
 
     <Fact>
     Public Sub LastOpenFile_ReopensTheFileItShows()
-        Dim datei = MupLaden()
-        Dim f1 = CType(Std("Form1"), StepViewer.Form1)
+        Dim datei = MupLaden(dir)
         ' netzwerk_einladen reads %APPDATA%\net3ds.ini, the file netzwerk_sichern wrote on loading.
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", dir)
         Try
-            f1.netzwerk_einladen()
+            F1.netzwerk_einladen()
         Finally
             Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Nothing)
         End Try
         M.neck = 0
         M.ngrup = 0
-        MitMeldungen(Sub() Klick(f1.RibbonLabel5))
+        MitMeldungen(Sub() Klick(F1.RibbonLabel5))
         Assert.Equal({4, 2}, {M.neck, M.ngrup})
         Assert.Equal(datei, M.meansdatei.Replace("\", "/").Replace("//", "/"))
     End Sub
 
     <Fact>
     Public Sub LastOpenFile_MissingFile_IsReported()
-        MupLaden()
-        Dim f1 = CType(Std("Form1"), StepViewer.Form1)
-        f1.RibbonLabel6.Text = " 2.   " & dir & "\weg.mup"
-        Dim meldungen = MitMeldungen(Sub() Klick(f1.RibbonLabel6))
+        MupLaden(dir)
+        F1.RibbonLabel6.Text = " 2.   " & dir & "\weg.mup"
+        Dim meldungen = MitMeldungen(Sub() Klick(F1.RibbonLabel6))
         Assert.Contains(meldungen, Function(t) t.Contains("File not found"))
         Assert.Equal(4, M.neck)
     End Sub

@@ -147,7 +147,7 @@ Public Class Form1Tests
         Assert.True(f1.RibbonCheckBox6.Checked)
         Dim n = Enumerable.Range(1, M.nelka).Count(Function(i) M.in7ka(i, 1) <> M.in7ka(i, 2))
         Assert.InRange(n, 1, 8)
-        Dim f = Puffer(Feld("_ModelKanten1"))
+        Dim f = Puffer(Feld("_ModelKanten1"), GetType(StepViewer.LineListData))
         Assert.Equal(n * 2 * 6, f.Length)
         For v = 0 To 2 * n - 1
             Assert.Equal(0.5F, Math.Max(Math.Abs(f(v * 6)), Math.Abs(f(v * 6 + 2))))
@@ -187,14 +187,14 @@ Public Class Form1Tests
     Public Sub NodeMode_PickSizeNumbering()
         Klick(f1.RibbonButton24)
         Assert.Equal(1, M.knoten_modus)
-        Assert.Equal(9 * 6 * 6, Puffer(Feld("_NodeMarker")).Length)
+        Assert.Equal(9 * 6 * 6, Puffer(Feld("_NodeMarker"), GetType(StepViewer.LineListData)).Length)
         ' Node 6 is (20, 0, 10); its cross turns red.
         Dim p = Bildpunkt(20, 0, 10)
         Doppelklick(New Drawing.Point(p.X + 3, p.Y - 2))
         Assert.Equal(6, Feld("_SelectedVertex"))
         Assert.Equal(6, M.iface2)
         Assert.StartsWith("Node  6:  X= 20  Y= 0  Z= 10", f1.ToolStripStatusLabel1.Text)
-        Dim f = Puffer(Feld("_NodeMarker"))
+        Dim f = Puffer(Feld("_NodeMarker"), GetType(StepViewer.LineListData))
         Assert.Equal({1.0F, 0F, 0F}, {f(5 * 36 + 3), f(5 * 36 + 4), f(5 * 36 + 5)})
         Assert.Equal({0F, 0F, 0.5F}, {f(3), f(4), f(5)})
 
@@ -203,7 +203,7 @@ Public Class Form1Tests
         kn.TrackBar1.Value = 100
         GetType(TrackBar).GetMethod("OnScroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(kn.TrackBar1, {EventArgs.Empty})
         Assert.Equal(2.0F, M.knoten_skalierung)
-        f = Puffer(Feld("_NodeMarker"))
+        f = Puffer(Feld("_NodeMarker"), GetType(StepViewer.LineListData))
         Assert.Equal(0.02F, f(6) - f(0), 5)
         kn.CheckBox1.Checked = True
         Assert.Equal(1, M.knoten_numerierung_einschalten)

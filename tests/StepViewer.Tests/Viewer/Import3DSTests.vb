@@ -9,7 +9,7 @@ Imports M = StepViewer.Module1
 ''' </summary>
 Public Class Import3DSTests
     ' Sets up Form1 and the folders (MUP folder = its temp folder), as for the other file jobs.
-    Private ReadOnly fj As New FileJobTests()
+    Private ReadOnly dir As String = Einrichten()
 
     Private Shared Function Chunk(id As Integer, ParamArray teile As Byte()()) As Byte()
         Dim daten = teile.SelectMany(Function(t) t).ToArray()
@@ -25,7 +25,6 @@ Public Class Import3DSTests
 
     <Fact>
     Public Sub Import3ds_TwoMeshesBecomeTwoPartsAndAreSaved()
-        Dim dir = M.meansstruktur.TrimEnd("\"c)
         Dim datei = Path.Combine(dir, "zwei.3ds")
         File.WriteAllBytes(datei, Chunk(&H4D4D, Chunk(&H3D3D,
             Netz("eins", {0, 0, 0, 1, 0, 0, 0, 1, 0}, {0, 1, 2}),

@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
@@ -8,19 +7,14 @@ Imports M = StepViewer.Module1
 ''' MeshSimplify (meshlib\meshsim.exe), Check Numbering (meakonxp.exe), Editor (editor.exe).
 ''' </summary>
 Public Class OutsideToolTests
-    ' Sets up Form1 and the folders (MUP folder = its temp folder) and loads files as the user does.
-    Private ReadOnly fj As New FileJobTests()
-    Private ReadOnly dir As String = M.meansstruktur.TrimEnd("\"c)
+    ' Sets up Form1 and the folders (MUP folder = its temp folder).
+    Private ReadOnly dir As String = Einrichten()
     Private ReadOnly app As String = AppDomain.CurrentDomain.BaseDirectory
     Private ReadOnly cwd As String = Directory.GetCurrentDirectory()
 
-    Private Function Hilfe(name As String, ParamArray args As Object()) As Object
-        Return GetType(FileJobTests).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Static).Invoke(fj, args)
-    End Function
-
     Private Sub ObjLaden(zeilen As IEnumerable(Of String))
         File.WriteAllLines(Path.Combine(dir, "m.obj"), zeilen)
-        Hilfe("Laden", Path.Combine(dir, "m.obj"), New Func(Of StepViewer.import, RadioButton)(Function(f) f.RadioButton13), False)
+        Laden(Path.Combine(dir, "m.obj"), Function(f) f.RadioButton13)
     End Sub
 
     ' Copies bin/<name> into the folder the viewer starts it from.
@@ -49,13 +43,13 @@ Public Class OutsideToolTests
         ' The viewer forms its folder as BaseDirectory + "meshlib" (under xunit BaseDirectory has no
         ' closing slash, unlike in the program).
         StandIn("meshlib/meshsim.exe", app & "meshlib")
-        Dim ms = CType(Hilfe("Std", "meshsimplify"), StepViewer.meshsimplify)
+        Dim ms = CType(Std("meshsimplify"), StepViewer.meshsimplify)
         Try
-            Hilfe("MitMeldungen", New Action(Sub()
-                                                 ms.Show()
-                                                 ms.TextBox1.Text = "0.5"
-                                                 ms.Button2.PerformClick()
-                                             End Sub))
+            MitMeldungen(Sub()
+                             ms.Show()
+                             ms.TextBox1.Text = "0.5"
+                             ms.Button2.PerformClick()
+                         End Sub)
         Finally
             ChDir(cwd)
         End Try
@@ -72,19 +66,19 @@ Public Class OutsideToolTests
         ObjLaden({"v 0 0 0", "v 1 0 0", "v 0 1 0", "v 1 0 0", "v 1 1 0", "v 0 1 0", "f 1 2 3", "f 4 5 6"})
         StandIn("meakonxp.exe", app)
         M.kantenmodell_modus = 0
-        Dim sb = CType(Hilfe("Std", "sauber"), StepViewer.sauber)
+        Dim sb = CType(Std("sauber"), StepViewer.sauber)
         Try
-            Hilfe("MitMeldungen", New Action(Sub()
-                                                 sb.Show()
-                                                 sb.CheckBox1.Checked = True
-                                                 sb.Button2.PerformClick()
-                                                 ' sauber's timer reads the result marker.
-                                                 Dim bis = Date.Now.AddSeconds(20)
-                                                 Do While Not sb.Label6.Text.Contains("nodal points") And Date.Now < bis
-                                                     Application.DoEvents()
-                                                     Threading.Thread.Sleep(20)
-                                                 Loop
-                                             End Sub))
+            MitMeldungen(Sub()
+                             sb.Show()
+                             sb.CheckBox1.Checked = True
+                             sb.Button2.PerformClick()
+                             ' sauber's timer reads the result marker.
+                             Dim bis = Date.Now.AddSeconds(20)
+                             Do While Not sb.Label6.Text.Contains("nodal points") And Date.Now < bis
+                                 Application.DoEvents()
+                                 Threading.Thread.Sleep(20)
+                             Loop
+                         End Sub)
         Finally
             ChDir(cwd)
         End Try
@@ -113,11 +107,10 @@ Public Class OutsideToolTests
     <Fact>
     Public Sub Editor_OpensTheModelFile()
         ObjLaden({"v 0 0 0", "v 1 0 0", "v 0 1 0", "f 1 2 3"})
-        Dim f1 = CType(Hilfe("Std", "Form1"), StepViewer.Form1)
         Dim vorher = Editoren()
         ChDir(BinDir)
         Try
-            Hilfe("Klick", f1.RibbonLabel2)
+            Klick(F1.RibbonLabel2)
         Finally
             ChDir(cwd)
         End Try

@@ -4,15 +4,13 @@ Imports M = StepViewer.Module1
 
 ''' <summary>
 ''' The viewer's tool windows (issue 10) through their own handlers, on the two-triangle model
-''' FileJobTests loads (nodes 0/0/0, 10/0/0, 0/20/0, 10/20/-5; triangle 1-2-3 in part 1, triangle
+''' ViewerKit.Mup (nodes 0/0/0, 10/0/0, 0/20/0, 10/20/-5; triangle 1-2-3 in part 1, triangle
 ''' 2-4-3 in the hidden part 2): the six new windows and the existing ones they work with.
 ''' </summary>
 Public Class ToolWindowTests
-    Private ReadOnly lader As New FileJobTests()
-    Private ReadOnly dir As String
+    Private ReadOnly dir As String = Einrichten()
 
     Public Sub New()
-        dir = CStr(GetType(FileJobTests).GetField("dir", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(lader))
         M.anzahl_animationen = 0
         M.markup_anzahl = 0
         M.reduce_modell = 0
@@ -21,28 +19,11 @@ Public Class ToolWindowTests
         M.edge_modus_an = 0
     End Sub
 
-    ' FileJobTests' own helpers: the default form, message boxes closed, ribbon click, model load.
-    Private Shared Function Rufe(ziel As Object, name As String, ParamArray args As Object()) As Object
-        Return GetType(FileJobTests).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Static Or BindingFlags.Instance).Invoke(ziel, args)
-    End Function
-    Private Shared Function Std(name As String) As Object
-        Return Rufe(Nothing, "Std", name)
-    End Function
-    Private Shared Function MitMeldungen(act As Action) As List(Of String)
-        Return CType(Rufe(Nothing, "MitMeldungen", act), List(Of String))
-    End Function
-    Private Shared Sub Klick(item As Object)
-        Rufe(Nothing, "Klick", item)
-    End Sub
     Private Function ModellLaden(Optional xe As Single = 0) As String
         M.xe_z = xe
-        Return CStr(Rufe(lader, "MupLaden"))
+        Return MupLaden(dir)
     End Function
-    Private Shared ReadOnly Property F1 As StepViewer.Form1
-        Get
-            Return CType(Std("Form1"), StepViewer.Form1)
-        End Get
-    End Property
+
     ' A control of a form that both programs name alike (Form3), by reflection.
     Private Shared Function Teil(form As Object, name As String) As Object
         Return form.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Instance Or BindingFlags.Public).GetValue(form)
