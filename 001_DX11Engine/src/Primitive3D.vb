@@ -125,21 +125,16 @@ Public MustInherit Class Primitive3D
     ''' Nothing, with LastError set to failure, if it cannot be made.
     ''' </summary>
     Private Function CreateBuffer(Of T As Structure)(items() As T, bindFlags As BindFlags, failure As EngineResult) As Buffer
-        Dim bufferDesc As BufferDescription
-        Dim nBytes As Long = items.Length * Marshal.SizeOf(Of T)()
+        Dim bufferDesc As New BufferDescription() With {
+            .SizeInBytes = items.Length * Marshal.SizeOf(Of T)(),
+            .Usage = ResourceUsage.Default,
+            .BindFlags = bindFlags,
+            .CpuAccessFlags = CpuAccessFlags.None,
+            .OptionFlags = ResourceOptionFlags.None
+        }
         Dim stream As DataStream = Nothing
-        bufferDesc = New BufferDescription()
-        bufferDesc.SizeInBytes = nBytes
-        bufferDesc.Usage = ResourceUsage.Default
-        bufferDesc.BindFlags = bindFlags
-        bufferDesc.CpuAccessFlags = CpuAccessFlags.None
-        bufferDesc.OptionFlags = ResourceOptionFlags.None
         Try
-            stream = New DataStream(nBytes, True, True)
-            stream.Position = 0
-            For Each item As T In items
-                stream.Write(Of T)(item)
-            Next
+            stream = New DataStream(items, True, True)
             stream.Position = 0
             CreateBuffer = New Buffer(_D3D11Device, stream, bufferDesc)
             stream.Close()

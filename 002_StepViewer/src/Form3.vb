@@ -62,7 +62,7 @@ Public Class Form3
         cad_file_input = TextBox2.Text
         cad_file_output = TextBox1.Text
         If Not umwandeln() Then Exit Sub
-        If pfadname_viewer <> "" AndAlso File.Exists(pfadname_viewer) Then
+        If File.Exists(pfadname_viewer) Then
             Process.Start(pfadname_viewer, """" & cad_file_output & """")
         End If
     End Sub
@@ -82,10 +82,12 @@ Public Class Form3
         filter = converter_filter
         If wert55 = 1 Then filter = 1
         If filter = 0 Then
-            filter = 1
-            If UCase(Microsoft.VisualBasic.Right(cad_file_output, 1)) = "J" Then filter = 2
-            If UCase(Microsoft.VisualBasic.Right(cad_file_output, 1)) = "L" Then filter = 3
-            If UCase(Microsoft.VisualBasic.Right(cad_file_output, 1)) = "F" Then filter = 5
+            Select Case UCase(Microsoft.VisualBasic.Right(cad_file_output, 1))
+                Case "J" : filter = 2
+                Case "L" : filter = 3
+                Case "F" : filter = 5
+                Case Else : filter = 1
+            End Select
         End If
         Label3.Text = ""
 
@@ -212,23 +214,22 @@ fehler:
                 Next
                 sw.WriteLine("endsolid CAD")
             Case 5
-                sw.WriteLine("  0" & vbCrLf & "SECTION" & vbCrLf & "  2" & vbCrLf & "TABLES")
-                sw.WriteLine("  0" & vbCrLf & "TABLE" & vbCrLf & "  2" & vbCrLf & "LAYER" & vbCrLf & " 70" & vbCrLf & farben.Count)
+                dxf(sw, "  0", "SECTION", "  2", "TABLES")
+                dxf(sw, "  0", "TABLE", "  2", "LAYER", " 70", farben.Count)
                 For g = 1 To farben.Count
-                    sw.WriteLine("  0" & vbCrLf & "LAYER" & vbCrLf & "  2" & vbCrLf & dxf_layer(farben(g - 1)) & vbCrLf & " 70" & vbCrLf & "0" _
-                        & vbCrLf & " 62" & vbCrLf & "7" & vbCrLf & "  6" & vbCrLf & "CONTINUOUS")
+                    dxf(sw, "  0", "LAYER", "  2", dxf_layer(farben(g - 1)), " 70", "0", " 62", "7", "  6", "CONTINUOUS")
                 Next g
-                sw.WriteLine("  0" & vbCrLf & "ENDTAB" & vbCrLf & "  0" & vbCrLf & "ENDSEC")
-                sw.WriteLine("  0" & vbCrLf & "SECTION" & vbCrLf & "  2" & vbCrLf & "ENTITIES")
+                dxf(sw, "  0", "ENDTAB", "  0", "ENDSEC")
+                dxf(sw, "  0", "SECTION", "  2", "ENTITIES")
                 For Each d As Integer() In dreiecke
-                    sw.WriteLine("  0" & vbCrLf & "3DFACE" & vbCrLf & "  8" & vbCrLf & dxf_layer(farben(d(3) - 1)))
+                    dxf(sw, "  0", "3DFACE", "  8", dxf_layer(farben(d(3) - 1)))
                     ' The fourth corner repeats the third.
                     For j = 0 To 3
                         n = d(Math.Min(j, 2)) - 1
-                        sw.WriteLine(" 1" & j & vbCrLf & zahl(kx(n)) & vbCrLf & " 2" & j & vbCrLf & zahl(ky(n)) & vbCrLf & " 3" & j & vbCrLf & zahl(kz(n)))
+                        dxf(sw, " 1" & j, zahl(kx(n)), " 2" & j, zahl(ky(n)), " 3" & j, zahl(kz(n)))
                     Next j
                 Next
-                sw.WriteLine("  0" & vbCrLf & "ENDSEC" & vbCrLf & "  0" & vbCrLf & "EOF")
+                dxf(sw, "  0", "ENDSEC", "  0", "EOF")
             Case Else
                 ' MUP in the layout the viewer reads (001 MUPReader): $NGR, $EKN, $COOR, -ENDE-.
                 sw.WriteLine("$NGR")
@@ -274,6 +275,11 @@ fehler:
     Private Function zahl_e(x As Double) As String
         Return x.ToString("0.0000000E+00", CultureInfo.InvariantCulture)
     End Function
+
+    ' Writes DXF lines (group code, value, ...) in one WriteLine, joined by vbCrLf.
+    Private Sub dxf(sw As StreamWriter, ParamArray zeilen() As String)
+        sw.WriteLine(Join(zeilen, vbCrLf))
+    End Sub
 
     Private Function dxf_layer(farbe As Integer()) As String
         Return "FARBE_" & farbe(0) & "_" & farbe(1) & "_" & farbe(2)

@@ -253,13 +253,6 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Node n in the coordinates the geometry is drawn in: (din8 - view centre) / xmaxver.
-    ''' </summary>
-    Private Function sichtkoordinaten(ByVal n As Integer) As Vector3
-        Return New Vector3((din8(n, 1) - xe_za) / xmaxver, (din8(n, 2) - ye_za) / xmaxver, (din8(n, 3) - ze_za) / xmaxver)
-    End Function
-
-    ''' <summary>
     ''' The shown node nearest to panel pixel (x, y), within 10 pixels; 0 for none.
     ''' </summary>
     Public Function FindVertex(ByVal x As Integer, ByVal y As Integer) As Integer

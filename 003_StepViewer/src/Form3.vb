@@ -9,20 +9,10 @@ Public Class Form3
         WindowLayout.WindowBringToTopAbsoluteNoActivate(Me)
         Me.Left = 0
         Me.Top = 480
-        Dim i, k As Integer
         Dim kmin(3), kmax(3) As Single
         If neck < 1 Then Exit Sub
         ' The ranges start as the model's box.
-        For k = 1 To 3
-            kmin(k) = din8(1, k)
-            kmax(k) = din8(1, k)
-        Next k
-        For i = 2 To neck
-            For k = 1 To 3
-                If din8(i, k) < kmin(k) Then kmin(k) = din8(i, k)
-                If din8(i, k) > kmax(k) Then kmax(k) = din8(i, k)
-            Next k
-        Next i
+        abmessungen.box_berechnen(kmin, kmax)
         TextBox1.Text = Str(kmin(1) + xe_z)
         TextBox2.Text = Str(kmax(1) + xe_z)
         TextBox3.Text = Str(kmin(2) + ye_z)
@@ -46,7 +36,7 @@ Public Class Form3
         von(3) = zahl(TextBox5.Text) - ze_z
         bis(3) = zahl(TextBox6.Text) - ze_z
         anzahl = 0
-        If le_ngr Is Nothing OrElse UBound(le_ngr) < nfla Then ReDim Preserve le_ngr(nfla)
+        If UBound(le_ngr) < nfla Then ReDim Preserve le_ngr(nfla)
         For f = 1 To nfla
             le_ngr(f) = 1
             For m = 1 To 3

@@ -212,14 +212,11 @@ Public Class Kanten1Data
 
     Protected Overrides Sub WriteVertices(ByVal vertexDatastream As DataStream)
         Dim vertex As CustomVertex.PositionColored
-        Dim i, k, knoten As Integer
+        Dim i, k As Integer
         For i = 1 To nelka
             If Not kante_zeigen(i) Then Continue For
             For k = 1 To 2
-                knoten = in7ka(i, k)
-                vertex.Position.X = (din8(knoten, 1) - xe_za) / xmaxver
-                vertex.Position.Y = (din8(knoten, 2) - ye_za) / xmaxver
-                vertex.Position.Z = (din8(knoten, 3) - ze_za) / xmaxver
+                vertex.Position = sichtkoordinaten(in7ka(i, k))
                 vertex.Color = _Farbe
                 vertexDatastream.Write(vertex)
             Next

@@ -61,6 +61,13 @@ Module Module1
     Public ze_za As Single
     Public xmaxver As Single
 
+    ''' <summary>
+    ''' Node n in the coordinates the geometry is drawn in: (din8 - view centre) / xmaxver.
+    ''' </summary>
+    Public Function sichtkoordinaten(ByVal n As Integer) As SlimDX.Vector3
+        Return New SlimDX.Vector3((din8(n, 1) - xe_za) / xmaxver, (din8(n, 2) - ye_za) / xmaxver, (din8(n, 3) - ze_za) / xmaxver)
+    End Function
+
     ' ---------------------------------------------------------------------------------------
     ' Files and folders
     ' ---------------------------------------------------------------------------------------

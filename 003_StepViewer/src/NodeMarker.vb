@@ -78,9 +78,7 @@ Public Class NodeMarker
         Dim achse() As Vector3 = {New Vector3(groesse, 0, 0), New Vector3(0, groesse, 0), New Vector3(0, 0, groesse)}
         For i = 1 To neck
             If Not _Zeigen(i) Then Continue For
-            mitte.X = (din8(i, 1) - xe_za) / xmaxver
-            mitte.Y = (din8(i, 2) - ye_za) / xmaxver
-            mitte.Z = (din8(i, 3) - ze_za) / xmaxver
+            mitte = sichtkoordinaten(i)
             If i = _Ausgewaehlt Then
                 vertex.Color = New Vector3(1, 0, 0)
             Else

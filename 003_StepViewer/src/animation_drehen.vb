@@ -50,9 +50,8 @@ Public Class animation_drehen
         n = Val(TextBox1.Text)
         If n < 1 Then Exit Sub
         If n > anzahl_animationen Then n = anzahl_animationen + 1
-        ' Room for at least 20 animations, the rows the Select list shows; animation_controller
-        ' also reads the array as (animation, 11).
-        If animations_felder Is Nothing OrElse UBound(animations_felder, 2) < n Then ReDim Preserve animations_felder(15, Math.Max(n, 20))
+        ' Form1 makes room for 20 animations; one more widens the array.
+        If UBound(animations_felder, 2) < n Then ReDim Preserve animations_felder(15, n)
         For k = 1 To 15
             animations_felder(k, n) = "0"
         Next k

@@ -17,7 +17,7 @@ Public Class pfade
 
     Private Function ordner(ByVal text As String) As String
         text = Trim(text)
-        If Mid(text, Len(text), 1) <> "\" Then text = text + "\"
+        If Not text.EndsWith("\") Then text = text + "\"
         Return text
     End Function
 

@@ -22,20 +22,12 @@ Partial Module sichern_
     ''' Reads the MUP/FEM file datei_name as the new model and shows it.
     ''' </summary>
     Public Sub einladen()
-        Dim i As Integer
-        If Not File.Exists(datei_name) Then
-            MsgBox("File not found: " & datei_name)
-            Exit Sub
-        End If
+        If datei_fehlt() Then Exit Sub
         If Not mup_lesen(True, 0) Then Exit Sub
 
         ' The loaded file becomes the model file: its folder the MUP folder, its name meansfile.
         meansdatei = datei_name
-        For i = Len(meansdatei) To 1 Step -1
-            If Mid(meansdatei, i, 1) = "\" Then Exit For
-        Next i
-        If i > 0 Then meansstruktur = Mid(meansdatei, 1, i)
-        meansfile = Mid(meansdatei, i + 1)
+        modelldatei_teilen()
         Form1.netzwerk_sichern()
         modell_zeigen()
     End Sub
@@ -44,10 +36,7 @@ Partial Module sichern_
     ''' Adds the MUP/FEM file datei_name to the model loaded; its groups follow the model's.
     ''' </summary>
     Public Sub fem_datei_zusammenfuegen()
-        If Not File.Exists(datei_name) Then
-            MsgBox("File not found: " & datei_name)
-            Exit Sub
-        End If
+        If datei_fehlt() Then Exit Sub
         ' import.datei_einladen has already raised ngrup by one for the added file.
         If Not mup_lesen(False, ngrup - datei_hinzufügen) Then Exit Sub
         modell_zeigen()
@@ -62,7 +51,6 @@ Partial Module sichern_
         Dim zeile As String
         Dim i, k, n3, k0, e0, f0 As Integer
         Dim nel_datei, ngrup_datei, neck_datei As Integer
-        Dim farbwert, rot, gruen, blau As Integer
 
         If neu Then
             neck = 0
@@ -104,15 +92,7 @@ Partial Module sichern_
                         If Val(Mid(zeile, 19, 5)) = -1 Then in5(k, 4) = -1
                         in5(k, 5) = 0
                         If UCase(Trim(Mid(zeile, 37, 16))) = "ANISOTROP" Then in5(k, 5) = 1
-                        ' The file holds R*65536+G*256+B; in memory col 6 is RGB() and 7-9 are R, G, B.
-                        farbwert = Val(Trim(Mid(zeile, 57, 15)))
-                        rot = Int(farbwert / 65536)
-                        gruen = Int((farbwert - 65536 * rot) / 256)
-                        blau = farbwert - (65536 * rot + 256 * gruen)
-                        in5(k, 6) = RGB(rot, gruen, blau)
-                        in5(k, 7) = rot
-                        in5(k, 8) = gruen
-                        in5(k, 9) = blau
+                        farbe_setzen(k, Val(Trim(Mid(zeile, 57, 15))))
                     Next i
                 Case "$EKN"
                     zeile = reader.ReadLine
@@ -223,11 +203,7 @@ fehler_einladen:
         Dim typ, mat As String
 
         If meansdatei = "" Then meansdatei = meansstruktur & "netz.fem"
-        For i = Len(meansdatei) To 1 Step -1
-            If Mid(meansdatei, i, 1) = "\" Then Exit For
-        Next i
-        If i > 0 Then meansstruktur = Mid(meansdatei, 1, i)
-        meansfile = Mid(meansdatei, i + 1)
+        modelldatei_teilen()
         datei_name = meansdatei
 
         On Error GoTo fehler_sichern
@@ -285,6 +261,23 @@ fehler_sichern:
         Return x.ToString("0.0000000E+00", CultureInfo.InvariantCulture).PadLeft(14)
     End Function
 
+    ' True, after a message, when the file datei_name to read is missing.
+    Private Function datei_fehlt() As Boolean
+        If File.Exists(datei_name) Then Return False
+        MsgBox("File not found: " & datei_name)
+        Return True
+    End Function
+
+    ' The model file meansdatei split into its folder meansstruktur and its name meansfile.
+    Private Sub modelldatei_teilen()
+        Dim i As Integer
+        For i = Len(meansdatei) To 1 Step -1
+            If Mid(meansdatei, i, 1) = "\" Then Exit For
+        Next i
+        If i > 0 Then meansstruktur = Mid(meansdatei, 1, i)
+        meansfile = Mid(meansdatei, i + 1)
+    End Sub
+
     ''' <summary>
     ''' Reads an OBJ file (v / f lines; g or o lines start a new group) as the new model. The
     ''' coordinates go to din8 as they are, since meshsimplify writes din8 without the offsets.
@@ -295,10 +288,7 @@ fehler_sichern:
         Dim i, j, nv, nf As Integer
         Dim nel_gruppe As Integer
 
-        If Not File.Exists(datei_name) Then
-            MsgBox("File not found: " & datei_name)
-            Exit Sub
-        End If
+        If datei_fehlt() Then Exit Sub
         On Error GoTo fehler_obj
         zeilen = File.ReadAllLines(datei_name)
         For i = 0 To zeilen.Length - 1
@@ -357,10 +347,7 @@ fehler_obj:
         Dim i, k, p As Integer
         Dim ecke(3) As Integer
 
-        If Not File.Exists(datei_name) Then
-            MsgBox("File not found: " & datei_name)
-            Exit Sub
-        End If
+        If datei_fehlt() Then Exit Sub
         bytes = File.ReadAllBytes(datei_name)
         If bytes.Length >= 84 Then anzahl = BitConverter.ToUInt32(bytes, 80)
         If bytes.Length < 84 Or anzahl < 1 Or bytes.Length < 84 + 50 * anzahl Then
@@ -402,10 +389,7 @@ fehler_obj:
         Dim i, k, g As Integer
         Dim viereck As Boolean
 
-        If Not File.Exists(datei_name) Then
-            MsgBox("File not found: " & datei_name)
-            Exit Sub
-        End If
+        If datei_fehlt() Then Exit Sub
         On Error GoTo fehler_dxf
         ' On "add File" import.datei_einladen has already raised ngrup by one.
         If datei_hinzufügen = 1 Then
@@ -558,15 +542,24 @@ fehler_dxf:
     ' A triangle group in the colours the STL import gives: yellow, red, green, blue in turn.
     Private Sub gruppe_setzen(g As Integer)
         Dim farben() As Integer = {16776960, 16711680, 65280, 255}
-        Dim farbwert As Integer = farben((g - 1) Mod 4)
         in5(g, 1) = 6
         in5(g, 2) = 3
         in5(g, 3) = 60
         in5(g, 4) = 1
-        in5(g, 7) = Int(farbwert / 65536)
-        in5(g, 8) = Int((farbwert Mod 65536) / 256)
-        in5(g, 9) = farbwert Mod 256
-        in5(g, 6) = RGB(in5(g, 7), in5(g, 8), in5(g, 9))
+        farbe_setzen(g, farben((g - 1) Mod 4))
+    End Sub
+
+    ' The colour of group g from R*65536+G*256+B (as the files hold it): column 6 RGB(), 7-9
+    ' red, green, blue.
+    Private Sub farbe_setzen(g As Integer, farbwert As Integer)
+        Dim rot, gruen, blau As Integer
+        rot = Int(farbwert / 65536)
+        gruen = Int((farbwert - 65536 * rot) / 256)
+        blau = farbwert - (65536 * rot + 256 * gruen)
+        in5(g, 6) = RGB(rot, gruen, blau)
+        in5(g, 7) = rot
+        in5(g, 8) = gruen
+        in5(g, 9) = blau
     End Sub
 
     ''' <summary>

@@ -125,24 +125,16 @@ Namespace SlimDX.DXGI
 
     Public Class SwapChain
         Inherits ComObject
-        Public ReadOnly Property Description As SwapChainDescription
         Public Property IsFullScreen As Boolean
 
         Public Sub New(factory As Factory, device As ComObject, description As SwapChainDescription)
-            _Description = description
         End Sub
 
         Public Function Present(syncInterval As Integer, flags As PresentFlags) As Result
             Return New Result
         End Function
 
-        ''' <summary>Zero width or height keeps the previous size (the window's size in DXGI).</summary>
         Public Function ResizeBuffers(count As Integer, width As Integer, height As Integer, format As Format, flags As SwapChainFlags) As Result
-            Dim m = _Description.ModeDescription
-            If width > 0 Then m.Width = width
-            If height > 0 Then m.Height = height
-            If format <> Format.Unknown Then m.Format = format
-            _Description.ModeDescription = m
             Return New Result
         End Function
     End Class

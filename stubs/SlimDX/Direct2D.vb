@@ -1,6 +1,5 @@
 ' Stand-in for SlimDX.Direct2D (2D drawing on a DXGI surface): factory, render target, brushes.
-' A plain stand-in: the drawing calls are accepted and nothing is drawn. The classes are Partial
-' so that a member the viewer's drawing code needs can be added in a separate file.
+' A plain stand-in: the drawing calls are accepted and nothing is drawn.
 ' Written from the callers in 001_DX11Engine and 003_StepViewer (Form1's Direct2D overlay).
 Imports System.Drawing
 
@@ -47,13 +46,13 @@ Namespace SlimDX.Direct2D
         Public Property MinimumFeatureLevel As FeatureLevel
     End Structure
 
-    Partial Public Class Factory
+    Public Class Factory
         Inherits ComObject
         Public Sub New(factoryType As FactoryType, debugLevel As DebugLevel)
         End Sub
     End Class
 
-    Partial Public Class RenderTarget
+    Public Class RenderTarget
         Inherits ComObject
 
         Public Shared Function FromDXGI(factory As Factory, surface As DXGI.Surface, properties As RenderTargetProperties) As RenderTarget
@@ -69,21 +68,15 @@ Namespace SlimDX.Direct2D
         End Sub
         Public Sub DrawTextLayout(origin As PointF, textLayout As DirectWrite.TextLayout, defaultBrush As Brush)
         End Sub
-        Public Sub DrawTextLayout(origin As Vector2, textLayout As DirectWrite.TextLayout, defaultBrush As Brush)
-        End Sub
         Public Sub DrawText(text As String, textFormat As DirectWrite.TextFormat, layoutRectangle As RectangleF, defaultBrush As Brush)
-        End Sub
-        Public Sub DrawLine(brush As Brush, point0 As PointF, point1 As PointF, Optional strokeWidth As Single = 1.0F)
-        End Sub
-        Public Sub FillRectangle(brush As Brush, rectangle As RectangleF)
         End Sub
     End Class
 
-    Partial Public MustInherit Class Brush
+    Public MustInherit Class Brush
         Inherits ComObject
     End Class
 
-    Partial Public Class SolidColorBrush
+    Public Class SolidColorBrush
         Inherits Brush
         Public Property Color As Color4
         Public Sub New(renderTarget As RenderTarget, color As Color4)

@@ -215,10 +215,7 @@ Namespace SlimDX.Direct3D11
         Inherits ComObject
         ''' <summary>The swap chain's back buffer.</summary>
         Public Shared Function FromSwapChain(Of T As Resource)(swapChain As DXGI.SwapChain, index As Integer) As T
-            Dim d = swapChain.Description.ModeDescription
-            Return CType(CObj(New Texture2D(Nothing, New Texture2DDescription With {
-                .Width = d.Width, .Height = d.Height, .Format = d.Format, .ArraySize = 1, .MipLevels = 1,
-                .BindFlags = BindFlags.RenderTarget, .SampleDescription = New DXGI.SampleDescription(1, 0)})), T)
+            Return CType(CObj(New Texture2D(Nothing, New Texture2DDescription())), T)
         End Function
     End Class
 
@@ -263,9 +260,7 @@ Namespace SlimDX.Direct3D11
 
     Public Class Texture2D
         Inherits Resource
-        Public ReadOnly Property Description As Texture2DDescription
         Public Sub New(device As Device, description As Texture2DDescription)
-            _Description = description
         End Sub
     End Class
 
@@ -366,9 +361,8 @@ Namespace SlimDX.Direct3D11
 
     Public Class SamplerState
         Inherits ComObject
-        Public ReadOnly Property Description As SamplerDescription
         Public Shared Function FromDescription(device As Device, description As SamplerDescription) As SamplerState
-            Return New SamplerState With {._Description = description}
+            Return New SamplerState()
         End Function
     End Class
 

@@ -593,10 +593,7 @@ Namespace SlimDX
         End Sub
 
         Public Sub New(color As System.Drawing.Color)
-            Alpha = color.A / 255.0F
-            Red = color.R / 255.0F
-            Green = color.G / 255.0F
-            Blue = color.B / 255.0F
+            Me.New(color.ToArgb())
         End Sub
 
         Public Shared Widening Operator CType(color As System.Drawing.Color) As Color4

@@ -319,8 +319,8 @@ Namespace SlimDX.Direct3D9
                 materials.AddRange(p.Materials)
             Next
 
-            ' Faces sorted by attribute (stable), then one attribute range per attribute id.
-            Dim sorted = triangles.Select(Function(t, idx) New With {.T = t, .Idx = idx}).OrderBy(Function(x) x.T(3)).ThenBy(Function(x) x.Idx).Select(Function(x) x.T).ToList()
+            ' Faces sorted by attribute (OrderBy is stable), then one attribute range per attribute id.
+            Dim sorted = triangles.OrderBy(Function(t) t(3)).ToList()
             Dim table As New List(Of AttributeRange)
             Dim s = 0
             While s < sorted.Count

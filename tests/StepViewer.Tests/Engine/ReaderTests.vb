@@ -45,6 +45,26 @@ Public Class ReaderTests
             ReadXFile(file)
             CreateRawData()
         End Sub
+        Public ReadOnly Property Indices As Integer()
+            Get
+                Return RawIndex
+            End Get
+        End Property
+        Public ReadOnly Property Positions As Vector3()
+            Get
+                Return RawPosition
+            End Get
+        End Property
+        Public ReadOnly Property Normals As Vector3()
+            Get
+                Return RawNormal
+            End Get
+        End Property
+        Public ReadOnly Property UVs As Vector2()
+            Get
+                Return RawUV
+            End Get
+        End Property
     End Class
 
     ' X runs 5, 3, 4, 0: the first value is a new minimum and must still count as the maximum.

@@ -48,12 +48,6 @@ Public Class Form1Tests
         Viewer.GetType("StepViewer.sichern_").GetMethod("einladen").Invoke(Nothing, Nothing)
     End Sub
 
-    ' The viewer's default form instance (My.Forms.name), the one its own code uses.
-    Private Shared Function Std(name As String) As Object
-        Dim forms = Viewer.GetType("StepViewer.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).GetValue(Nothing)
-        Return forms.GetType().GetProperty(name).GetValue(forms)
-    End Function
-
     Private Function Feld(name As String) As Object
         Return GetType(StepViewer.Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f1)
     End Function
@@ -71,11 +65,6 @@ Public Class Form1Tests
         System.Buffer.BlockCopy(b.Data, 0, f, 0, b.Data.Length)
         Return f
     End Function
-
-    ' A click on a ribbon item, as its control raises it.
-    Private Shared Sub Klick(item As Object)
-        item.GetType().GetMethod("Klick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(item, Nothing)
-    End Sub
 
     ' Where model point (x, y, z) is on RenderPanel.
     Private Function Bildpunkt(x As Single, y As Single, z As Single) As Drawing.Point

@@ -1,6 +1,4 @@
-Imports System.Reflection
 Imports System.Text
-Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
 ''' <summary>
@@ -33,21 +31,8 @@ Public Class Import3DSTests
         Dim f = New StepViewer._3ds()
         Dim gesehen As New List(Of String)
         ' The user picks the file in the dialog Load opens; the lists are read before the form closes.
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim dialog = f.OpenFileDialog_3DS
-                               Dim form = CType(GetType(FileDialog).GetField("form", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), Form)
-                               If form Is Nothing OrElse Not form.Visible Then Exit Sub
-                               CType(GetType(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), ComboBox).Text = datei
-                               CType(GetType(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), Button).PerformClick()
-                           End Sub
         AddHandler f.ListBox_Triangle.SelectedIndexChanged, Sub() gesehen.Add(f.ComboBox_SubObjects.Items.Count & " " & f.ListBox_Vertex.Items(0).ToString() & " " & f.ListBox_Triangle.Items.Count)
-        t.Start()
-        Try
-            f.Show()
-        Finally
-            t.Stop()
-        End Try
+        MitDatei(datei, Sub() f.Show())
 
         Assert.Equal("2 V0: (0,00, 0,00, 0,00) 1", gesehen.Single())
         Assert.Equal({7, 3, 3, 2}, {M.neck, M.nel, M.nfla, M.ngrup})

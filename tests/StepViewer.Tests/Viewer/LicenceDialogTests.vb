@@ -1,18 +1,11 @@
-Imports System.Reflection
 Imports System.Windows.Forms
+Imports M = StepViewer.Module1
 
 ''' <summary>
 ''' The viewer's start as the program runs it: the licence dialog Form2, with bin/ (and its
 ''' setting.dat) as working directory.
 ''' </summary>
 Public Class LicenceDialogTests
-    Private Shared ReadOnly Viewer As Assembly = GetType(Form2).Assembly
-
-    ''' <summary>A global of the viewer's Module1 (the converter has the same names).</summary>
-    Private Shared Function G(name As String) As Object
-        Return Viewer.GetType("StepViewer.Module1").GetField(name).GetValue(Nothing)
-    End Function
-
     ''' <summary>
     ''' Shows Form2 from bin/. The folder of the day-count file exists on every Windows; it is made
     ''' here from the file name the dialog itself puts together (qkl, qb12).
@@ -22,7 +15,7 @@ Public Class LicenceDialogTests
         Dim f As New Form2()
         f.qkl()
         f.qb12()
-        Directory.CreateDirectory(Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & CStr(G("mdate")).Replace("\", "/")))
+        Directory.CreateDirectory(Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & M.mdate.Replace("\", "/")))
         f.Show()
         Return f
     End Function
@@ -30,19 +23,19 @@ Public Class LicenceDialogTests
     <Fact>
     Public Sub StartCountsTheDaysAndShowsThemInTheTitle()
         Using f = StartDialog()
-            Dim tage = CLng(G("mku_testversion"))
+            Dim tage = M.mku_testversion
             Assert.Equal(CLng((Date.Today - New Date(2023, 8, 20)).TotalDays), tage)
             Assert.Equal("Demo-Runtime " & tage & " of 50", f.Text)
 
             ' pixel_berechnen keeps first and last use after 80 blank lines of its file; the same day counts as 1.
-            Dim zeilen = File.ReadAllLines(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & CStr(G("mdate")))
+            Dim zeilen = File.ReadAllLines(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & M.mdate)
             Assert.Equal(CStr(Date.Today), zeilen(81))
-            Dim datei = CLng(G("mdatediff_datei"))
+            Dim datei = M.mdatediff_datei
             Assert.Equal(Math.Max(1L, DateDiff(DateInterval.Day, CDate(zeilen(80)), Date.Today)), datei)
-            Dim genommen = CInt(G("itage_wird_genommen"))
-            Assert.Equal(If(datei = CLng(G("mdatediff_reg")), CInt(datei), -1), genommen)
+            Dim genommen = M.itage_wird_genommen
+            Assert.Equal(If(datei = M.mdatediff_reg, CInt(datei), -1), genommen)
             ' kblq: the days in blocks of kbl2 = 14, rounded up, from 1 to 8.
-            Assert.Equal(Math.Min(8, Math.Max(1, CInt(Math.Ceiling(genommen / 14.0)))), CInt(G("kbl")))
+            Assert.Equal(Math.Min(8, Math.Max(1, CInt(Math.Ceiling(genommen / 14.0)))), M.kbl)
         End Using
     End Sub
 
@@ -56,9 +49,9 @@ Public Class LicenceDialogTests
 
         Using f = StartDialog()
             ' Integer /= Integer rounds the quotient back to Integer.
-            Dim nummer = CInt(serial / CInt(G("kbl")))
+            Dim nummer = CInt(serial / M.kbl)
             Assert.Equal(nummer.ToString(), f.lblSerialNumber.Text)
-            Assert.Equal(CStr(Math.Abs(CDbl(nummer))), G("registration_code"))
+            Assert.Equal(CStr(Math.Abs(CDbl(nummer))), M.registration_code)
         End Using
     End Sub
 
@@ -72,11 +65,9 @@ Public Class LicenceDialogTests
                 Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
-            Dim forms = Viewer.GetType("StepViewer.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
-            Dim haupt = CType(forms.GetType().GetProperty("Form1").GetValue(forms), Form)
             Assert.False(f.Visible)
-            Assert.True(haupt.Visible)
-            haupt.Hide()
+            Assert.True(F1.Visible)
+            F1.Hide()
         End Using
     End Sub
 End Class

@@ -123,28 +123,6 @@ Public Class ToolWindowTests
         an.Close()
     End Sub
 
-    ' Answers the next file dialog with the given path (Mono's dialog form and its file name box).
-    Private Shared Function MitDatei(datei As String, act As Action) As List(Of String)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   Dim dlg = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
-                                   If TypeOf dlg Is FileDialog Then
-                                       Dim fd = GetType(FileDialog)
-                                       CType(fd.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Control).Text = datei
-                                       CType(fd.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Return MitMeldungen(act)
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
-    End Function
-
     <Fact>
     Public Sub Animation_SavedLoadedSelectedAndStarted()
         Dim modell = ModellLaden()

@@ -3,8 +3,9 @@ Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' What the viewer's job tests share: the default forms, message boxes closed, ribbon clicks,
-''' loading a file through the import form as the user does, and a small MUP model.
+''' What the viewer's job tests share: the default forms, message boxes closed, file dialogs
+''' answered, ribbon clicks, loading a file through the import form as the user does, and a small
+''' MUP model.
 ''' </summary>
 Friend Module ViewerKit
     Private ReadOnly Viewer As Assembly = GetType(StepViewer.import).Assembly
@@ -94,6 +95,29 @@ $ZOOM_DX11
             t.Dispose()
         End Try
         Return texte
+    End Function
+
+    ' Runs act, answering its file dialogs with the given path (Mono's dialog form and its file
+    ' name box) and closing its message boxes.
+    Friend Function MitDatei(datei As String, act As Action) As List(Of String)
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                   Dim dlg = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
+                                   If TypeOf dlg Is FileDialog Then
+                                       Dim fd = GetType(FileDialog)
+                                       CType(fd.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Control).Text = datei
+                                       CType(fd.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            Return MitMeldungen(act)
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
     End Function
 
     Friend Sub Klick(item As Object)
