@@ -190,11 +190,10 @@ nchste:
         End If
     End Sub
     ''' <summary>
-    ''' Closing the main window ends the whole application, not just this form: means_beenden
-    ''' releases the device, saves the folders and recent files and ends.
+    ''' End stops the whole application, not just this form.
     ''' </summary>
     Private Sub Form1_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.FormClosed
-        means_beenden()
+        End
     End Sub
 
     'Form overrides dispose to clean up the component list.

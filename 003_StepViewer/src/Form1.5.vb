@@ -11,12 +11,6 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Nodes, node count and face count the edge lines in7ka were last found for by
-    ''' hidden_line.kanten_bestimmen, so that they are searched again only for other faces.
-    ''' </summary>
-    Private _KantenSchluessel As String
-
-    ''' <summary>
     ''' Makes the engine objects on RenderPanel, reads the colours and the folders with the recent
     ''' files, and saves the first view as the main view.
     ''' </summary>
@@ -100,7 +94,7 @@ Partial Public Class Form1
                 _ModelKanten1b = New Kanten1bData(_DX11Device)
                 If _ModelKanten1b.LastError <> EngineResultType.EngineResult.OK Then _ModelKanten1b = Nothing
             ElseIf RibbonCheckBox6.Checked Then
-                kanten_bestimmen_wenn_neu()
+                hidden_line.kanten_bestimmen()
                 _ModelKanten1 = New Kanten1Data(_DX11Device)
                 If _ModelKanten1.LastError <> EngineResultType.EngineResult.OK Then _ModelKanten1 = Nothing
             End If
@@ -111,21 +105,6 @@ Partial Public Class Form1
             End If
         End If
         Render()
-    End Sub
-
-    ''' <summary>
-    ''' Finds the edge lines (hidden_line.kanten_bestimmen) when the faces differ from those they
-    ''' were last found for, or when something else has written in7ka since.
-    ''' </summary>
-    Private Sub kanten_bestimmen_wenn_neu()
-        Dim i, summe As Integer
-        For i = 1 To nfla
-            summe = (summe * 31 + kfl(i, 1) * 7 + kfl(i, 2) * 3 + kfl(i, 3)) And &HFFFFFF
-        Next
-        Dim schluessel As String = Str(nfla) & Str(neck) & Str(summe)
-        If schluessel & Str(nelka) = _KantenSchluessel Then Exit Sub
-        hidden_line.kanten_bestimmen()
-        _KantenSchluessel = schluessel & Str(nelka)
     End Sub
 
     ''' <summary>

@@ -598,24 +598,13 @@ fehler_dxf:
     ''' View centre xe_za/ye_za/ze_za = middle of the nodes' box, scale xmaxver = its largest side.
     ''' </summary>
     Public Sub gesamtansicht_module1()
-        Dim i As Integer
-        Dim xmin, xmax, ymin, ymax, zmin, zmax As Single
+        Dim kmin(3), kmax(3) As Single
         If neck = 0 Then Exit Sub
-        xmin = din8(1, 1) : xmax = xmin
-        ymin = din8(1, 2) : ymax = ymin
-        zmin = din8(1, 3) : zmax = zmin
-        For i = 2 To neck
-            If din8(i, 1) < xmin Then xmin = din8(i, 1)
-            If din8(i, 1) > xmax Then xmax = din8(i, 1)
-            If din8(i, 2) < ymin Then ymin = din8(i, 2)
-            If din8(i, 2) > ymax Then ymax = din8(i, 2)
-            If din8(i, 3) < zmin Then zmin = din8(i, 3)
-            If din8(i, 3) > zmax Then zmax = din8(i, 3)
-        Next i
-        xe_za = (xmin + xmax) / 2
-        ye_za = (ymin + ymax) / 2
-        ze_za = (zmin + zmax) / 2
-        xmaxver = Math.Max(xmax - xmin, Math.Max(ymax - ymin, zmax - zmin))
+        abmessungen.box_berechnen(kmin, kmax)
+        xe_za = (kmin(1) + kmax(1)) / 2
+        ye_za = (kmin(2) + kmax(2)) / 2
+        ze_za = (kmin(3) + kmax(3)) / 2
+        xmaxver = Math.Max(kmax(1) - kmin(1), Math.Max(kmax(2) - kmin(2), kmax(3) - kmin(3)))
         If xmaxver = 0 Then xmaxver = 1
     End Sub
 

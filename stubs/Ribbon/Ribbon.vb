@@ -9,13 +9,11 @@
 Namespace System.Windows.Forms
 
     Public Enum RibbonArrowDirection
-        Down
         Left
     End Enum
 
     Public Enum RibbonElementSizeMode
-        None
-        Compact
+        Compact = 1
     End Enum
 
     Public Class RibbonItemCollection
@@ -204,7 +202,6 @@ Namespace System.Windows.Forms
         Inherits RibbonItem
 
         Public Enum CheckBoxStyle
-            CheckBox
             ToggleSwitch
         End Enum
 

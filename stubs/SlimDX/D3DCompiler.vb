@@ -10,7 +10,6 @@ Namespace SlimDX.D3DCompiler
     <Flags>
     Public Enum ShaderFlags
         None = 0
-        Debug = 1
     End Enum
 
     <Flags>

@@ -16,12 +16,10 @@ Namespace SlimDX.Direct3D11
     <Flags>
     Public Enum DeviceCreationFlags
         None = 0
-        Debug = 2
     End Enum
 
     <Flags>
     Public Enum BindFlags
-        None = 0
         VertexBuffer = 1
         IndexBuffer = 2
         ConstantBuffer = 4

@@ -14,8 +14,6 @@ Namespace SlimDX.Direct3D9
     End Enum
 
     Public Enum Pool
-        [Default] = 0
-        Managed = 1
         SystemMemory = 2
     End Enum
 
@@ -45,7 +43,6 @@ Namespace SlimDX.Direct3D9
     End Enum
 
     Public Enum DeviceType
-        Hardware = 1
         NullReference = 4
     End Enum
 
@@ -57,7 +54,6 @@ Namespace SlimDX.Direct3D9
     ''' <summary>Fixed-function vertex format bits.</summary>
     <Flags>
     Public Enum VertexFormat
-        None = 0
         Position = 2
         Normal = &H10
         Texture1 = &H100
@@ -160,9 +156,8 @@ Namespace SlimDX.Direct3D9
         Public Property TextureFileName As String
     End Structure
 
-    Public Structure EffectInstance
-        Public Property EffectFileName As String
-    End Structure
+    Public Class EffectInstance
+    End Class
 
     Public Structure VertexBufferDescription
         Public Property Format As Format

@@ -4,18 +4,15 @@
 Namespace SlimDX.DirectWrite
 
     Public Enum FactoryType
-        [Shared] = 0
         Isolated = 1
     End Enum
 
     Public Enum FontWeight
-        Normal = 400
         Bold = 700
     End Enum
 
     Public Enum FontStyle
         Normal = 0
-        Italic = 2
     End Enum
 
     Public Enum FontStretch

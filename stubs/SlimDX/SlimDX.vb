@@ -19,10 +19,9 @@ Namespace SlimDX
         End Sub
     End Class
 
-    ''' <summary>Stand-in: the HRESULT a call returns; always success (0).</summary>
-    Public Structure Result
-        Public Code As Integer
-    End Structure
+    ''' <summary>Stand-in: the HRESULT a call returns; the callers read none of it.</summary>
+    Public Class Result
+    End Class
 
     Public Structure Rational
         Public Numerator As Integer

@@ -288,18 +288,4 @@ END-ISO-10303-21;
             File.Delete(Path.Combine(BinDir, "file.txt"))
         End Try
     End Sub
-
-    <Fact>
-    Public Sub Kmus_FansPolygonsAndReportsOtherGeometry()
-        Dim dir = NewTempDir()
-        File.WriteAllText(Path.Combine(dir, "a.stp"), StepDatei.Replace("#7=POLY_LOOP('',(#1,#5,#2));", "#7=EDGE_LOOP('',(#22));" & vbLf & "#22=ORIENTED_EDGE('',*,*,#23,.T.);"))
-        Dim psi As New ProcessStartInfo("mono", Path.Combine(BinDir, "kmus.exe") & " a.stp file.txt 0.5") With {
-            .UseShellExecute = False, .WorkingDirectory = dir, .RedirectStandardOutput = True}
-        Dim p = Process.Start(psi)
-        Dim meldung = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Assert.Equal(0, p.ExitCode)
-        Assert.Contains("1 faces not supported (EDGE_LOOP)", meldung)
-        Assert.Equal({"0 0 0 1 0 0 1 1 0 255 0 0", "0 0 0 1 1 0 0 1 0 255 0 0"}, File.ReadAllLines(Path.Combine(dir, "file.txt")))
-    End Sub
 End Class

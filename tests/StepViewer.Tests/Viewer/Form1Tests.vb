@@ -286,7 +286,7 @@ Public Class Form1Tests
     End Sub
 
     ' Quit (the quick-access button) and closing the window end the process, so each runs in a
-    ' child test run (Kind_BeendetDasProgramm); the recent-file list is saved on the way out.
+    ' child test run (Kind_BeendetDasProgramm); Quit saves the recent-file list on the way out.
     <Fact>
     Public Sub Quit_And_WindowClose_EndTheProgram()
         For Each art In {"quit", "close"}
@@ -300,8 +300,8 @@ Public Class Form1Tests
                 Assert.True(p.WaitForExit(60000))
                 Assert.Equal(0, p.ExitCode)
                 Assert.DoesNotContain("Finished:", text)
-                Assert.EndsWith("platte.mup", File.ReadAllLines(Path.Combine(aus, "net3ds.ini")).Last())
-                Assert.Equal(art = "close", text.Contains("DX11Device.Dispose: Disposing engine"))
+                Dim ini = Path.Combine(aus, "net3ds.ini")
+                If art = "quit" Then Assert.EndsWith("platte.mup", File.ReadAllLines(ini).Last()) Else Assert.False(File.Exists(ini))
             End Using
         Next
     End Sub

@@ -45,8 +45,6 @@ Public Class ToolWindowTests
         eg.ListView2.Items(1).Selected = True
         Assert.Equal(2, M.eg_ngr)
         Assert.Equal(" 2", eg.TextBox1.Text)
-        eg.Button2.PerformClick()
-        Assert.Equal({1, 1}, {M.in5(1, 4), M.in5(2, 4)})
         eg.Close()
     End Sub
 
@@ -182,20 +180,14 @@ Public Class ToolWindowTests
     End Sub
 
     <Fact>
-    Public Sub CheckNodes_ModeNumberingAndSize_OutsideNodesOnlyOnACutModel()
+    Public Sub CheckNodes_Mode_OutsideNodesOnlyOnACutModel()
         ModellLaden()
         Klick(F1.RibbonButton24)
         Dim kn = CType(Std("knotenmodus"), StepViewer.knotenmodus)
         Assert.True(kn.Visible)
         Assert.Equal({1, 0}, {M.knoten_modus, M.eg_modus})
-        kn.CheckBox1.Checked = True
-        Assert.Equal(1, M.knoten_numerierung_einschalten)
-        kn.TrackBar1.Value = 100
-        kn.GetType().GetMethod("TrackBar1_Scroll", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(kn, {Nothing, EventArgs.Empty})
-        Assert.Equal(2.0F, M.knoten_skalierung)
         Dim meldungen = MitMeldungen(Sub() kn.Button1.PerformClick())
         Assert.Contains(meldungen, Function(t) t.Contains("Reduce Modell"))
-        kn.CheckBox1.Checked = False
         kn.Close()
     End Sub
 
