@@ -427,7 +427,7 @@ Partial Public Class Form1
         objWriter1.Close()
 
     End Sub
-    Private Sub RibbonButton20_Click(sender As Object, e As EventArgs)
+    Private Sub RibbonButton20_Click(sender As Object, e As EventArgs) Handles RibbonButton20.Click
         texteingabe.Show()
     End Sub
     Private Sub RibbonButton12_Click(sender As Object, e As EventArgs) Handles RibbonButton12.Click

@@ -14,6 +14,7 @@ Partial Class Form1
     Friend WithEvents RibbonSeparator7 As System.Windows.Forms.RibbonSeparator
     Friend WithEvents RibbonSeparator8 As System.Windows.Forms.RibbonSeparator
     Friend WithEvents RibbonButton21 As System.Windows.Forms.RibbonButton
+    Friend WithEvents RibbonButton20 As System.Windows.Forms.RibbonButton
     Friend WithEvents RibbonSeparator9 As System.Windows.Forms.RibbonSeparator
     Friend WithEvents RibbonLabel37 As System.Windows.Forms.RibbonLabel
     Friend WithEvents RibbonLabel65 As System.Windows.Forms.RibbonLabel

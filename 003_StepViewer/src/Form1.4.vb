@@ -8,7 +8,7 @@ Partial Public Class Form1
     'Required by the Windows Form Designer
 
     ''' <summary>
-    ''' Runs once per tick for every configured animation, then redraws the scene once after all of
+    ''' Runs once per tick for every animation switched on, then redraws the scene once after all of
     ''' them have stepped.
     ''' </summary>
     Private Sub Timer5_Tick_1(ByVal sender As Object, ByVal e As EventArgs) Handles Timer5.Tick
@@ -18,6 +18,8 @@ Partial Public Class Form1
         Dim winkel_cos As Single
         Dim feldnummer As Integer
         For feldnummer = 1 To anzahl_animationen
+            ' Row 11 is -1 for an animation switched off in Animation > Select.
+            If Val(animations_felder(11, feldnummer)) = -1 Then GoTo nchste
             ' Row 15 holds a start delay in ticks. With 0 the animation runs from the first tick;
             ' otherwise it waits until timer5_laufzeit reaches that count.
             If Val(animations_felder(15, feldnummer)) = 0 Then

@@ -177,12 +177,18 @@ Partial Public Class Form1
                 _ModelGeometry.Draw()
             End If
             _Scene.ModeSolid()
-            ' The triangle picked in Triangle mode, red over its face.
+            ' The triangle picked in Triangle mode, red over its face. DrawFacet counts only the
+            ' drawn triangles (hidden parts skipped): it takes the picked row's place among them.
             If flaechen_modus = 1 And _SelectedFacet > 0 Then
                 _Scene.ZTestOverlay()
                 _Scene.SetMaterial(Color.Red)
                 _Scene.SetShader(VertexLayout.PositionNormalColored, ShaderPreset.PlainColor)
-                _ModelGeometry.DrawFacet(_SelectedFacet)
+                Dim stelle As Integer = 0
+                For i = 1 To _SelectedFacet
+                    If le(i) = 0 Then Continue For
+                    If in5(le(i), 4) <> -1 Then stelle = stelle + 1
+                Next
+                _ModelGeometry.DrawFacet(stelle)
                 _Scene.ZTestEnabled()
             End If
         End If

@@ -89,6 +89,7 @@ Partial Class Form1
         Me.RibbonSeparator7 = New System.Windows.Forms.RibbonSeparator()
         Me.RibbonSeparator8 = New System.Windows.Forms.RibbonSeparator()
         Me.RibbonButton21 = New System.Windows.Forms.RibbonButton()
+        Me.RibbonButton20 = New System.Windows.Forms.RibbonButton()
         Me.RibbonSeparator9 = New System.Windows.Forms.RibbonSeparator()
         Me.RibbonLabel37 = New System.Windows.Forms.RibbonLabel()
         Me.RibbonLabel65 = New System.Windows.Forms.RibbonLabel()
@@ -516,6 +517,7 @@ Partial Class Form1
         Me.RibbonPanel4.Items.Add(Me.RibbonSeparator7)
         Me.RibbonPanel4.Items.Add(Me.RibbonSeparator8)
         Me.RibbonPanel4.Items.Add(Me.RibbonButton21)
+        Me.RibbonPanel4.Items.Add(Me.RibbonButton20)
         Me.RibbonPanel4.Items.Add(Me.RibbonSeparator9)
         Me.RibbonPanel4.Items.Add(Me.RibbonLabel37)
         Me.RibbonPanel4.Items.Add(Me.RibbonLabel65)
@@ -544,6 +546,10 @@ Partial Class Form1
         Me.RibbonButton21.Image = CType(resources.GetObject("RibbonButton21.Image"), System.Drawing.Image)
         Me.RibbonButton21.SmallImage = CType(resources.GetObject("RibbonButton21.SmallImage"), System.Drawing.Image)
         Me.RibbonButton21.Text = "Measure"
+        '
+        'RibbonButton20
+        '
+        Me.RibbonButton20.Text = "Text"
         '
         'RibbonLabel37
         '

@@ -2,8 +2,8 @@ Imports System.IO
 Imports DX11Engine
 Imports System.Math
 ''' <summary>
-''' Form listing the animations with checkboxes. In this form, column 11 of row i in
-''' animations_felder is the on/off flag of animation i: 1 is on, -1 is off.
+''' Form listing the animations with checkboxes. In this form, field 11 of animation i,
+''' animations_felder(11, i), is the on/off flag of animation i: 1 is on, -1 is off.
 ''' </summary>
 Public Class animation_controller
 
@@ -29,7 +29,7 @@ Public Class animation_controller
         Dim i As Integer
         ' Rows 1 to anzahl_animationen are used, so index 0 is never touched.
         For i = 1 To anzahl_animationen
-            animations_felder(i, 11) = 1
+            animations_felder(11, i) = 1
         Next
         Call neu_listview()
     End Sub
@@ -41,7 +41,7 @@ Public Class animation_controller
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         Dim i As Integer
         For i = 1 To anzahl_animationen
-            animations_felder(i, 11) = -1
+            animations_felder(11, i) = -1
         Next
     End Sub
     ''' <summary>
@@ -72,7 +72,7 @@ Public Class animation_controller
             itm(0) = "Animation " + Str(i + 1)
             item_ = New ListViewItem(itm)
             ListView2.Items.Add(item_)
-            If animations_felder(i + 1, 11) = 1 Then
+            If animations_felder(11, i + 1) = 1 Then
                 item_.Checked = True
             End If
         Next
@@ -108,12 +108,12 @@ Public Class animation_controller
                 j = j + 1
                 ' Each flag is reset to -1 first, so the net result is 1 for checked rows and -1
                 ' for all others.
-                animations_felder(j, 11) = -1
+                animations_felder(11, j) = -1
                 If thing.Checked Then
-                    If animations_felder(j, 11) = -1 Then
-                        animations_felder(j, 11) = 1
+                    If animations_felder(11, j) = -1 Then
+                        animations_felder(11, j) = 1
                     Else
-                        animations_felder(j, 11) = -1
+                        animations_felder(11, j) = -1
                     End If
                 End If
             Next
@@ -140,9 +140,9 @@ man2:
             j = 0
             For Each thing In ListView2.Items
                 j = j + 1
-                animations_felder(j, 11) = 1
+                animations_felder(11, j) = 1
                 If thing.Checked = False Then
-                    animations_felder(j, 11) = -1
+                    animations_felder(11, j) = -1
                 End If
             Next
             Form1.Render2()

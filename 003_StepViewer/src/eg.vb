@@ -20,6 +20,7 @@ Public Class eg
             Me.Text = "Parts =" + Str(ngrup)
         End If
         TextBox1.Text = Str(eg_ngr)
+        Form1.Render2()
     End Sub
 
     ''' <summary>

@@ -1,7 +1,8 @@
 ' Stand-in for SlimDX.Direct3D11 (Direct3D 11 device, context, resources, states, shaders).
 ' A plain stand-in: objects construct, accept their calls and dispose; nothing is drawn.
 ' Buffers keep their bytes (from the DataStream they were created with, and from
-' DeviceContext.UpdateSubresource) so that the geometry the engine builds can be read back.
+' DeviceContext.UpdateSubresource) so that the geometry the engine builds can be read back;
+' the context lists the frame's DrawIndexed calls.
 ' Written from the callers in 001_DX11Engine and 003_StepViewer; only the members they call.
 Imports SlimDX.D3DCompiler
 
@@ -137,11 +138,15 @@ Namespace SlimDX.Direct3D11
 
         Public Sub ClearRenderTargetView(view As RenderTargetView, color As Color4)
         End Sub
+        ''' <summary>First index and index count of each DrawIndexed call since the depth buffer was last cleared (the frame's start).</summary>
+        Public ReadOnly Property DrawnIndexed As New List(Of Integer())
         Public Sub ClearDepthStencilView(view As DepthStencilView, flags As DepthStencilClearFlags, depth As Single, stencil As Byte)
+            DrawnIndexed.Clear()
         End Sub
         Public Sub Draw(vertexCount As Integer, startVertexLocation As Integer)
         End Sub
         Public Sub DrawIndexed(indexCount As Integer, startIndexLocation As Integer, baseVertexLocation As Integer)
+            DrawnIndexed.Add({startIndexLocation, indexCount})
         End Sub
 
         ''' <summary>Copies the bytes of the box's stream (from its start) into the buffer.</summary>

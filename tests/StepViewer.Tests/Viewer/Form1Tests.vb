@@ -208,16 +208,27 @@ Public Class Form1Tests
         Assert.Equal(7, Feld("_SelectedFacet"))
         Assert.Equal("Triangle 7", f1.ToolStripStatusLabel1.Text)
 
-        ' As eg2 starts it: the picked triangles become part 3 on the next middle-button press.
+        ' As eg2 starts it: the picked triangles become part 3 on the next middle-button press,
+        ' and the parts window, opened anew, draws the model with it (no longer part 2's blue).
         M.aktion = 5 : M.ngr_neu = 3 : M.pan_wieder_einschalten = 1
         ReDim M.ibe(M.nfla)
-        Doppelklick(Mitte(1))
-        Doppelklick(Mitte(2))
-        Assert.Equal({1, 1, 0}, {M.ibe(1), M.ibe(2), M.ibe(3)})
-        Maus("OnMouseDown", MouseButtons.Middle, Mitte(1))
-        Maus("OnMouseUp", MouseButtons.Middle, Mitte(1))
-        Assert.Equal({3, 3, 1}, {M.le(1), M.le(2), M.le(3)})
+        Doppelklick(Mitte(5))
+        Doppelklick(Mitte(6))
+        Assert.Equal({1, 1, 0}, {M.ibe(5), M.ibe(6), M.ibe(7)})
+        Maus("OnMouseDown", MouseButtons.Middle, Mitte(5))
+        Maus("OnMouseUp", MouseButtons.Middle, Mitte(5))
+        Assert.Equal({3, 3, 2}, {M.le(5), M.le(6), M.le(7)})
         Assert.Equal(3, M.ngrup)
+        Assert.NotEqual("0,0,1", Farbe(5))
+
+        ' Part 1 hidden in the parts window: triangle 7 is the third drawn, red in the next frame.
+        Dim eg = CType(Std("eg"), StepViewer.eg)
+        eg.ListView2.Items(0).Checked = False
+        Klick(f1.RibbonLabel35)
+        Doppelklick(Mitte(7))
+        f1.Render()
+        Assert.Contains({6, 3}, CType(Feld("_DX11Device"), DX11Engine.DX11Device).D3D11Device.ImmediateContext.DrawnIndexed)
+        eg.Close()
     End Sub
 
     <Fact>

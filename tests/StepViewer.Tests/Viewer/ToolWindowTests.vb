@@ -142,8 +142,16 @@ Public Class ToolWindowTests
         Assert.Equal(1, ac.ListView2.Items.Count)
         Klick(F1.RibbonLabel76)
         F1.Timer5.Enabled = False
-        Privat(F1, "Timer5_Tick_1")
-        Assert.Equal(10.0F, M.din8(2, 2), 4)
+        ' Switched off in Select (box unticked, row clicked), Timer5 leaves part 1; on again, it turns it.
+        For Each an In {False, True}
+            Dim zeile = ac.ListView2.Items(0)
+            Assert.Equal(Not an, zeile.Checked)
+            zeile.Checked = an
+            zeile.Selected = True
+            GetType(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ac.ListView2, {New MouseEventArgs(MouseButtons.Left, 1, zeile.Bounds.X + 20, zeile.Bounds.Y + 3, 0)})
+            Privat(F1, "Timer5_Tick_1")
+            Assert.Equal(If(an, 10.0F, 0F), M.din8(2, 2), 4)
+        Next
         Klick(F1.RibbonLabel75)
         ac.Close()
     End Sub
@@ -151,8 +159,9 @@ Public Class ToolWindowTests
     <Fact>
     Public Sub TextMarkup_AddedAtTheCursorAndSavedWithTheModel()
         ModellLaden()
+        Assert.Contains(F1.RibbonButton20, F1.RibbonPanel4.Items)
+        Klick(F1.RibbonButton20)
         Dim te = CType(Std("texteingabe"), StepViewer.texteingabe)
-        te.Show()
         Assert.Equal(1, M.textbox_eingabe_geoeffnet)
         te.Label9.Text = "X:  120"
         te.Label8.Text = "Y:  45"
