@@ -142,15 +142,15 @@ l0:
 
 
         ' Argument 0 is the executable. Argument 1 is the input path, and any later argument
-        ' becomes the output path, with the last one winning. Both are lowercased.
+        ' becomes the output path, with the last one winning.
         Dim cmdline() = Environment.GetCommandLineArgs()
         Dim Ende As Integer = cmdline.Length - 1
         Dim c As Integer
         For c = 1 To Ende
             If c = 1 Then
-                cad_file_input = cmdline(c).ToLower
+                cad_file_input = cmdline(c)
             Else
-                cad_file_output = cmdline(c).ToLower
+                cad_file_output = cmdline(c)
             End If
         Next c
 

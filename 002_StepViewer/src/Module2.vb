@@ -8,8 +8,9 @@ Module Module2
     Public cad_file_input As String
     Public cad_file_output As String
     Public pfadname_viewer As String
-    ' Chosen in Setting: "0.9", "0.5", "0.1" or "0.01"; handed to step 1 (kmus.exe).
-    Public step_presicion As String
+    ' Chosen in Setting: "0.9", "0.5", "0.1" or "0.01"; handed to step 1 (kmus.exe). It starts
+    ' at "coarse", as Setting shows it checked.
+    Public step_presicion As String = "0.9"
 
     ' Licence strings (qkl, qb12).
     Public qb1, qb2, qb3, qbdate As String
@@ -30,7 +31,8 @@ Module Module2
 
     Public mdatediff_datei, mdatediff_reg, mku_testversion As Long
 
-    ' Colours closer than this (per channel, as a part of 255) share one DXF layer.
-    Public toleranz_farben_dxf As Single
+    ' Colours closer than this (per channel, as a part of 255) share one DXF layer; it starts at
+    ' "moderate", as Setting shows it checked.
+    Public toleranz_farben_dxf As Single = 0.1
 
 End Module

@@ -94,10 +94,10 @@ Public Class dxf_save
         Dim i, n4, p1, p2 As Integer
         Dim xx0, yy0, zz0 As Single
 
-        ' Scans back for the last backslash; the loop stops with i at its index, or at 0 if there
-        ' is none.
+        ' Scans back for the last backslash (or slash, as Mono gives paths); the loop stops with i
+        ' at its index, or at 0 if there is none.
         For i = Len(dateinam) - 1 To 1 Step -1
-            If Mid(dateinam, i, 1) = "\" Then Exit For
+            If Mid(dateinam, i, 1) = "\" Or Mid(dateinam, i, 1) = "/" Then Exit For
         Next i
         ' Keeps the folder with its trailing backslash, e.g. "C:\a\new.dxf" gives i = 5 and
         ' "C:\a\"; a name without a backslash gives "".

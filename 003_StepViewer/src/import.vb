@@ -70,6 +70,7 @@ Partial Public Class import
         ' An added file gets a new group number for its triangles, and eg is reopened.
         If datei_hinzufügen = 1 Then
             ngrup = ngrup + 1
+            felder_anlegen()
             eg.Close()
             eg.Show()
         End If
@@ -174,7 +175,7 @@ Partial Public Class import
         pos1 = 0
         len1 = Len(meansdxf)
         For i = len1 To 1 Step -1
-            If Mid(meansdxf, i, 1) = "\" Then
+            If Mid(meansdxf, i, 1) = "\" Or Mid(meansdxf, i, 1) = "/" Then
                 pos1 = 1
                 Exit For
             End If
@@ -539,7 +540,7 @@ FehlerBehandlung:
                 n = n + 1
                 len1 = Len(item)
                 For i = len1 To 2 Step -1
-                    If Mid(item, i, 1) = "\" Then
+                    If Mid(item, i, 1) = "\" Or Mid(item, i, 1) = "/" Then
                         Directories = Mid(item, i + 1, len1)
                         Exit For
                     End If

@@ -53,7 +53,7 @@ Public Class meshsimplify
         neck_sim = neck
         workdir = System.AppDomain.CurrentDomain.BaseDirectory
         ' Relative names below (file.obj, meshsim.exe, file4.txt, file2.obj) resolve against the
-        ' meshlib folder, so the drive and folder must be switched first.
+        ' meshlib folder, so the drive and folder must be switched first, and back at the end.
         ChDrive(Mid(workdir + "meshlib", 1, 1))
         ChDir(workdir + "meshlib")
         meansfile = "file.obj"
@@ -120,6 +120,7 @@ Public Class meshsimplify
                 End If
             End If
         End With
+        ChDir(workdir)
     End Sub
 
     Private Sub RadioButton6_CheckedChanged(sender As Object, e As EventArgs)

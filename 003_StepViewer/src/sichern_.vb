@@ -73,7 +73,7 @@ Partial Module sichern_
                     nel_datei = Val(Mid(zeile, InStr(zeile, "ELEMENTE:") + 10))
                     zeile = reader.ReadLine
                     ngrup_datei = Val(Mid(zeile, InStr(zeile, "ELEMENTGRUPPEN:") + 15))
-                    If neu Then felder_pruefen(0, nel_datei, ngrup_datei)
+                    felder_pruefen(0, e0 + nel_datei, g0 + ngrup_datei)
                     zeile = reader.ReadLine
                     zeile = reader.ReadLine
                     For i = 1 To ngrup_datei
@@ -116,7 +116,7 @@ Partial Module sichern_
                     zeile = reader.ReadLine
                     k = Val(Mid(zeile, InStr(zeile, "CADKNOTEN:") + 12))
                     If k > 0 Then neck_datei = k
-                    If neu Then felder_pruefen(neck_datei, 0, 0)
+                    felder_pruefen(k0 + neck_datei, 0, 0)
                     zeile = reader.ReadLine
                     For i = 1 To neck_datei
                         zeile = reader.ReadLine
@@ -145,8 +145,9 @@ Partial Module sichern_
                         End If
                     End If
                 Case "$MARKUP"
-                    ' A count, then eight lines per text markup (markup_felder 1..8).
+                    ' A count, then eight lines per text markup (markup_felder 1..8); they are shown.
                     k = Val(reader.ReadLine)
+                    markup_erstellen = 1
                     If markup_felder Is Nothing OrElse UBound(markup_felder, 2) < markup_anzahl + k Then ReDim Preserve markup_felder(8, markup_anzahl + k)
                     For i = 1 To k
                         markup_anzahl = markup_anzahl + 1
@@ -570,14 +571,21 @@ fehler_dxf:
         felder_pruefen(din8zulaessig, in7zulaessig, 1)
     End Sub
 
-    ' Sizes the model arrays for a new model that is larger than they are.
+    ' Sizes the model arrays for a model that is larger than they are, keeping their content.
     Private Sub felder_pruefen(neck_neu As Integer, nel_neu As Integer, ngrup_neu As Integer)
-        If din8 Is Nothing OrElse UBound(din8, 1) < neck_neu Then ReDim din8(Math.Max(neck_neu, din8zulaessig), 3)
-        If in7 Is Nothing OrElse UBound(in7, 1) < nel_neu Then ReDim in7(Math.Max(nel_neu, in7zulaessig), 10)
-        If kfl Is Nothing OrElse UBound(kfl, 1) < nel_neu Then ReDim kfl(Math.Max(nel_neu, in7zulaessig), 11)
-        If le Is Nothing OrElse UBound(le) < nel_neu Then ReDim le(Math.Max(nel_neu, in7zulaessig))
-        If in5 Is Nothing OrElse UBound(in5, 1) < Math.Max(ngrup_neu, nel_neu) Then ReDim in5(Math.Max(ngrup_neu, nel_neu) + 1, 10)
+        If din8 Is Nothing OrElse UBound(din8, 1) < neck_neu Then din8 = vergroessert(din8, Math.Max(neck_neu, din8zulaessig), 3)
+        If in7 Is Nothing OrElse UBound(in7, 1) < nel_neu Then in7 = vergroessert(in7, Math.Max(nel_neu, in7zulaessig), 10)
+        If kfl Is Nothing OrElse UBound(kfl, 1) < nel_neu Then kfl = vergroessert(kfl, Math.Max(nel_neu, in7zulaessig), 11)
+        If le Is Nothing OrElse UBound(le) < nel_neu Then ReDim Preserve le(Math.Max(nel_neu, in7zulaessig))
+        If in5 Is Nothing OrElse UBound(in5, 1) < Math.Max(ngrup_neu, nel_neu) Then in5 = vergroessert(in5, Math.Max(ngrup_neu, nel_neu) + 1, 10)
     End Sub
+
+    ' A (n, spalten) array holding the rows of feld, which has as many columns.
+    Private Function vergroessert(Of T)(feld As T(,), n As Integer, spalten As Integer) As T(,)
+        Dim neu(n, spalten) As T
+        If feld IsNot Nothing Then Array.Copy(feld, neu, feld.Length)
+        Return neu
+    End Function
 
     ' The model just read: view centred, parts window refreshed.
     Private Sub modell_zeigen()

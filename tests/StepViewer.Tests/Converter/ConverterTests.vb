@@ -244,6 +244,27 @@ END-ISO-10303-21;
     End Sub
 
     <Fact>
+    Public Sub Dxf_BeforeSettingIsOpened_ColoursWithinModerateShareALayer()
+        ' A fresh start (own AppDomain), Setting not opened: Convert a red and a near red to DXF.
+        Dim d = AppDomain.CreateDomain("Start", Nothing, AppDomain.CurrentDomain.SetupInformation)
+        Try
+            d.DoCallBack(AddressOf DxfOhneSetting)
+            Assert.Equal(1, CType(d.GetData("z"), String()).Count(Function(l) l = "LAYER") - 1)
+        Finally
+            AppDomain.Unload(d)
+        End Try
+    End Sub
+
+    Private Shared Sub DxfOhneSetting()
+        Dim f3 = Std("Form3"), stp = Path.Combine(NewTempDir(), "a.stp")
+        File.WriteAllText(stp, StepDatei.Replace("COLOUR_RGB('',0.,0.,1.)", "COLOUR_RGB('',1.,.05,0.)"))
+        Ctl(f3, "TextBox2").Text = stp
+        Ctl(f3, "TextBox1").Text = stp & ".dxf"
+        OhneMeldung(Sub() Klick(f3, "Button2_Click"))
+        AppDomain.CurrentDomain.SetData("z", File.ReadAllLines(stp & ".dxf"))
+    End Sub
+
+    <Fact>
     Public Sub OnlyFileTxt_SkipsStep1()
         ' file.txt beside the program, a green triangle; the STEP file named does not exist.
         File.WriteAllLines(Prog & "file.txt", {"0 0 0 2 0 0 0 2 0 0 255 0"})
@@ -263,8 +284,7 @@ END-ISO-10303-21;
 
     <Fact>
     Public Sub CallerRun_WritesMupThenMup3Txt()
-        ' As the viewer's steploader_starten starts it: from the shared folder, spaces written as "=";
-        ' the converter lowercases the paths.
+        ' As the viewer's steploader_starten starts it: from the shared folder, spaces written as "=".
         Dim dir = NewTempDir()
         File.WriteAllText(Path.Combine(dir, "Zwei Teile.STP"), StepDatei)
         Dim mup = Path.Combine(dir, "mup", "cad.mup")

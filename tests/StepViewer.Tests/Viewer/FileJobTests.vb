@@ -60,7 +60,7 @@ Public Class FileJobTests
         Assert.Equal("255,255,0", Farbe(1))
         Assert.Equal("0,0,255", Farbe(2))
         Assert.Equal(-1, M.in5(2, 4))
-        Assert.Equal(1, M.markup_anzahl)
+        Assert.Equal({1, 1}, {M.markup_anzahl, M.markup_erstellen})
         Assert.Equal("Bohrung", M.markup_felder(1, 1))
     End Sub
 
@@ -175,9 +175,16 @@ Public Class FileJobTests
         MupLaden(dir)
         M.in5(2, 4) = 1
         M.kantenmodell_modus = 0
-        M.outside_modus = 1
-        M.meansfile = dir & "\neu.dxf"
-        CType(Std("dxf_save"), StepViewer.dxf_save).dxf_sichern()
+        ' Export DXF, START, the file picked in Mono's dialog (a "/" path); the next DXF import lists it.
+        MitDatei(dir & "/neu.dxf", Sub()
+                                      Export(Function(f) f.Button1)
+                                      Export(Function(f) f.Button1)
+                                  End Sub)
+        Dim imp = CType(Std("import"), StepViewer.import)
+        imp.Show()
+        imp.RadioButton2.Checked = True
+        Assert.Equal({"neu.dxf"}, imp.lstFiles.Items.Cast(Of String)())
+        imp.Close()
         Dim zeilen = File.ReadAllLines(Path.Combine(dir, "neu.dxf"))
         Dim t = Array.IndexOf(zeilen, "TABLES")
         Assert.Equal({"SECTION", "2", "TABLES", "0", "TABLE", "2", "LAYER"}, zeilen.Skip(t - 2).Take(7).ToArray())

@@ -45,5 +45,13 @@ Public Class Import3DSTests
         Dim gesichert = File.ReadAllLines(Path.Combine(dir, "netz.fem"))
         Assert.Contains(gesichert, Function(z) z.StartsWith("ANZAHL ELEMENTE:") AndAlso Val(z.Substring(16)) = 3)
         Assert.Contains(gesichert, Function(z) z.StartsWith("ANZAHL GESAMTKNOTEN:") AndAlso Val(z.Substring(20)) = 7)
+        ' Then a MUP and an STL added to it (Add File): the arrays grow and keep the model.
+        File.WriteAllText(Path.Combine(dir, "teil.mup"), Mup)
+        Laden(Path.Combine(dir, "teil.mup"), hinzu:=True)
+        File.WriteAllText(Path.Combine(dir, "d.stl"), "outer loop" & vbLf & "vertex 9 0 0" & vbLf & "vertex 9 1 0" & vbLf & "vertex 8 0 0" & vbLf)
+        Laden(Path.Combine(dir, "d.stl"), Function(s) s.RadioButton1, hinzu:=True)
+        Assert.Equal({14, 6, 5}, {M.neck, M.nel, M.ngrup})
+        Assert.Equal({5, 7, 6, 4, 5}, {M.in7(3, 1), M.in7(3, 2), M.in7(3, 3), M.le(5), M.le(6)})
+        Assert.Equal({6.0F, 9.0F}, {M.din8(7, 1) + M.xe_z, M.din8(12, 1) + M.xe_z})
     End Sub
 End Class

@@ -50,6 +50,8 @@ Public Class OutsideToolTests
                              ms.TextBox1.Text = "0.5"
                              ms.Button2.PerformClick()
                          End Sub)
+            ' Back in the program's folder, where File > Editor starts editor.exe.
+            Assert.Equal(app, Directory.GetCurrentDirectory())
         Finally
             ChDir(cwd)
         End Try

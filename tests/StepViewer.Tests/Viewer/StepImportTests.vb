@@ -33,8 +33,12 @@ END-ISO-10303-21;
 
     <Fact>
     Public Sub StepImport_RunsTheConverterInBinAndLoadsItsModel()
-        File.WriteAllText(Path.Combine(dir, "zwei.stp"), StepDatei)
-        M.meansstep = dir & "\"
+        ' The default folders as the viewer names them (Form1.2.vb).
+        Directory.CreateDirectory(dir & "/STEP")
+        Directory.CreateDirectory(dir & "/MUP")
+        File.WriteAllText(dir & "/STEP/zwei.stp", StepDatei)
+        M.meansstep = dir & "\STEP\"
+        M.meansstruktur = dir & "\MUP\"
         ' The program runs from bin/: its folder (BaseDirectory) is bin/ while the import runs.
         Dim setup = CType(GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(AppDomain.CurrentDomain), AppDomainSetup)
         Dim basis = setup.ApplicationBase
@@ -75,7 +79,7 @@ END-ISO-10303-21;
         End Try
         Assert.False(zuLange, "no mup3.txt from the converter")
         Assert.Empty(meldungen)
-        Assert.Equal(Path.Combine(dir, "cad.mup"), M.meansdatei.Replace("\", "/"))
+        Assert.Equal(dir & "/MUP/cad.mup", M.meansdatei.Replace("\", "/"))
         Assert.Equal({4, 2, 2, 2}, {M.neck, M.nel, M.nfla, M.ngrup})
         Assert.Equal({4.0F, 3.0F, 2.0F}, {M.din8(4, 1) + M.xe_z, M.din8(4, 2) + M.ye_z, M.din8(4, 3) + M.ze_z})
         Assert.Equal({2, 4, 3}, {M.in7(2, 1), M.in7(2, 2), M.in7(2, 3)})
