@@ -49,6 +49,7 @@ Public Class Form3
         Label6.Text = "Triangles:" + Str(anzahl)
         If anzahl = 0 Then Exit Sub
         knotenmodus.reduziert_modell_auf_die_aktivierten_rote_flaechen()
+        kantenmodell_modus = 1
     End Sub
 
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click

@@ -11,6 +11,8 @@ Module Module1
     Public din8(,) As Single
     ''' <summary>Copy of din8 kept by original_koordinaten_sichern.</summary>
     Public din8_sicher(,) As Single
+    ''' <summary>Copy of le kept by the model cut, for original_model_return.</summary>
+    Public le_sicher() As Integer
     ''' <summary>Element nodes (element, 1..10); column 4 is the face or edge id.</summary>
     Public in7(,) As Integer
     ''' <summary>Group of each element or face; 0 hides it.</summary>

@@ -55,19 +55,20 @@ Public Class knotenmodus
             n3 = kfl(k, 3)
             If nnn(n1) = 0 Then
                 neck_neu = neck_neu + 1
+                nnn(n1) = neck_neu
             End If
-            nnn(n1) = neck_neu
             If nnn(n2) = 0 Then
                 neck_neu = neck_neu + 1
+                nnn(n2) = neck_neu
             End If
-            nnn(n2) = neck_neu
             If nnn(n3) = 0 Then
                 neck_neu = neck_neu + 1
+                nnn(n3) = neck_neu
             End If
-            nnn(n3) = neck_neu
 105:
         Next k
         jj = 0
+        le_sicher = le.Clone()
         For k = 1 To nfla
             k1 = le(k)
 
@@ -75,6 +76,7 @@ Public Class knotenmodus
             If le_ngr(k) = 0 Then GoTo 106
 
             jj = jj + 1
+            le(jj) = k1
             n1 = kfl(k, 1)
             n2 = kfl(k, 2)
             n3 = kfl(k, 3)
@@ -134,6 +136,7 @@ Public Class knotenmodus
         kantenmodell_modus = 0
         nel = nel_sim
         ngrup = ngrup1
+        le = le_sicher
 
 
         For k = 1 To nel

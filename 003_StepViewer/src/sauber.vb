@@ -341,9 +341,9 @@ geh2:
                 End If
             Next j1
 101:
-            ' Stops before anything is changed when the next duplicate would make the count equal
+            ' Stops before anything is changed when the next duplicate would make the count reach
             ' neck*0.8. With neck = 100 that is the 80th.
-            If j4 + 1 = neck * 0.8 Then
+            If j4 + 1 >= neck * 0.8 Then
                 MsgBox("Model has more than " + Str(neck * 0.8) + " bad Nodes!")
                 Exit Sub
             End If
@@ -497,8 +497,7 @@ may:
         End If
 
 
-        ' Moves surviving elements to the front. nfla is the new count, nel stays unchanged, and
-        ' column 10 keeps the element's former index.
+        ' Moves surviving elements to the front in le, in7 and kfl; nfla and nel are the new count.
         nfla = 0
         For i = 1 To nel
             If le(i) <> 0 Then
@@ -506,11 +505,13 @@ may:
                 le(nfla) = le(i)
                 For jp = 1 To 3
                     kfl(nfla, jp) = in7(i, jp)
+                    in7(nfla, jp) = in7(i, jp)
                 Next jp
-                kfl(nfla, 10) = i
+                kfl(nfla, 10) = nfla
                 kfl(nfla, 4) = kfl(i, 1)
             End If
         Next i
+        nel = nfla
 
         Form1.Render2()
     End Sub
@@ -550,7 +551,7 @@ geh2:
                 End If
             Next j1
 101:
-            If j4 + 1 = neck * 0.8 Then
+            If j4 + 1 >= neck * 0.8 Then
                 MsgBox("Model has more than " + Str(neck * 0.8) + " bad Nodes!")
                 Exit Sub
             End If

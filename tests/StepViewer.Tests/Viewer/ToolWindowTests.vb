@@ -5,7 +5,8 @@ Imports M = StepViewer.Module1
 ''' <summary>
 ''' The viewer's tool windows (issue 10) through their own handlers, on the two-triangle model
 ''' ViewerKit.Mup (nodes 0/0/0, 10/0/0, 0/20/0, 10/20/-5; triangle 1-2-3 in part 1, triangle
-''' 2-4-3 in the hidden part 2): the six new windows and the existing ones they work with.
+''' 2-4-3 in the hidden part 2), the cuts and node checks on a three-part grid (GitterLaden): the
+''' six new windows and the existing ones they work with.
 ''' </summary>
 Public Class ToolWindowTests
     Private ReadOnly dir As String = Einrichten()
@@ -23,6 +24,26 @@ Public Class ToolWindowTests
         M.xe_z = xe
         Return MupLaden(dir)
     End Function
+
+    ' A model of our own: 6 x 3 nodes 10 apart (x 0..50, y 0..20), two triangles a cell, row by
+    ' row; part 1 x 0..10, part 2 x 10..30, part 3 x 30..50 (18 nodes, 20 triangles).
+    Private Sub GitterLaden()
+        Dim t = "$NGR" & vbLf & "ANZAHL ELEMENTE: 20" & vbLf & "ANZAHL ELEMENTGRUPPEN: 3" & vbLf & "x" & vbLf & "x" & vbLf
+        For g = 1 To 3
+            t &= String.Format("{0,6}     6     3    1SHEL3        ISOTROP         {1,19}", g, 255 * g) & vbLf
+        Next
+        t &= "$EKN" & vbLf & "x" & vbLf & "x" & vbLf
+        For c = 0 To 9
+            Dim a = (c \ 5) * 6 + c Mod 5 + 1
+            t &= String.Format("{0,6}{1,4} {2,6} {3,6} {4,6}" & vbLf & "{5,6}{1,4} {3,6} {6,6} {4,6}" & vbLf, 2 * c + 1, (c Mod 5 + 1) \ 2 + 1, a, a + 1, a + 6, 2 * c + 2, a + 7)
+        Next
+        t &= "$COOR" & vbLf & "ANZAHL GESAMTKNOTEN:  18" & vbLf & "x" & vbLf & "x" & vbLf & "x" & vbLf
+        For n = 0 To 17
+            t &= String.Format("{0,16}{1,14} {2,14} {3,14}", n + 1, (n Mod 6) * 10, (n \ 6) * 10, 0) & vbLf
+        Next
+        File.WriteAllText(Path.Combine(dir, "gitter.mup"), t & "-ENDE-" & vbLf)
+        Laden(Path.Combine(dir, "gitter.mup"))
+    End Sub
 
     ' A control of a form that both programs name alike (Form3), by reflection.
     Private Shared Function Teil(form As Object, name As String) As Object
@@ -63,23 +84,31 @@ Public Class ToolWindowTests
 
     <Fact>
     Public Sub CoordinateCuts_CutThenOutsideNodesThenPartsAndEdgesBringTheModelBack()
-        ModellLaden()
-        M.in5(2, 4) = 1
+        GitterLaden()
         Klick(F1.RibbonButton24)
         Dim kn = CType(Std("knotenmodus"), StepViewer.knotenmodus)
         kn.Button4.PerformClick()
         Dim cut As Object = Std("Form3")
-        Assert.Equal({"-5", " 0"}, {Teil(cut, "TextBox5").Text, Teil(cut, "TextBox6").Text})
-        Teil(cut, "TextBox5").Text = "-1"
+        ' The corners of a face; the cut keeps faces 1-4 and 11-14.
+        Dim ecken As Func(Of Integer, String) = Function(f) String.Join(" ", From k In {1, 2, 3} From a In {1, 2} Select M.din8(M.kfl(f, k), a))
+        Dim behalten = {1, 2, 3, 4, 11, 12, 13, 14}.Select(ecken).ToArray()
+        Assert.Equal({" 0", " 50"}, {Teil(cut, "TextBox1").Text, Teil(cut, "TextBox2").Text})
+        Teil(cut, "TextBox2").Text = "20"
         Teil(cut, "Button1").PerformClick()
-        Assert.Equal({3, 1, 1}, {M.neck, M.nfla, M.reduce_modell})
-        Assert.Equal(10.0F, M.din8(M.kfl(1, 2), 1))
+        Assert.Equal({9, 8, 1}, {M.neck, M.nfla, M.reduce_modell})
+        Assert.Equal(behalten, Enumerable.Range(1, 8).Select(ecken))
+        Assert.Equal({1, 1, 2, 2, 1, 1, 2, 2}, M.le.Skip(1).Take(8))
         kn.Button1.PerformClick()
-        Assert.Equal(3, M.nelka)
+        Assert.Equal(8, M.nelka)
+        kn.Button2.PerformClick()
+        Dim sa = CType(Std("sauber"), StepViewer.sauber)
+        sa.TextBox1.Text = "100"
+        Assert.Equal({"Model has more than  7.2 bad Nodes!"}, MitMeldungen(Sub() sa.Button2.PerformClick()))
+        sa.Close()
         kn.Button5.PerformClick()
-        Assert.Equal({4, 2, 2}, {M.neck, M.nfla, M.nel})
-        Assert.Equal(-5.0F, M.din8(4, 3))
-        Assert.Equal({2, 4, 3}, {M.kfl(2, 1), M.kfl(2, 2), M.kfl(2, 3)})
+        Assert.Equal({18, 20, 20}, {M.neck, M.nfla, M.nel})
+        Assert.Equal({2, 1}, {M.le(5), M.le(11)})
+        Assert.Equal({12, 18, 17}, {M.kfl(20, 1), M.kfl(20, 2), M.kfl(20, 3)})
         cut.Close()
         kn.Close()
     End Sub
@@ -267,15 +296,21 @@ Public Class ToolWindowTests
 
     <Fact>
     Public Sub CheckBadNodes_MergesADoubleNode()
-        ModellLaden()
-        ' Node 4 moved onto node 2: triangle 2-4-3 collapses.
-        M.din8(4, 1) = 10 : M.din8(4, 2) = 0 : M.din8(4, 3) = 0
+        GitterLaden()
         Klick(F1.RibbonButton24)
         CType(Std("knotenmodus"), StepViewer.knotenmodus).Button2.PerformClick()
         Dim sa = CType(Std("sauber"), StepViewer.sauber)
         sa.CheckBox1.Checked = False
+        ' Every node within the tolerance: more than 18 * 0.8 bad nodes, nothing changed.
+        sa.TextBox1.Text = "100"
+        Assert.Equal({"Model has more than  14.4 bad Nodes!"}, MitMeldungen(Sub() sa.Button2.PerformClick()))
+        Assert.Equal({18, 20}, {M.neck, M.nfla})
+        ' Node 8 moved onto node 2: triangles 2 (2-8-7) and 3 (2-3-8) collapse.
+        M.din8(8, 1) = 10 : M.din8(8, 2) = 0
+        sa.TextBox1.Text = "0.000001"
         MitMeldungen(Sub() sa.Button2.PerformClick())
-        Assert.Equal({3, 1}, {M.neck, M.nfla})
+        Assert.Equal({17, 18, 18}, {M.neck, M.nfla, M.nel})
+        Assert.Equal({3, 8, 2, 2, 2}, {M.in7(2, 1), M.in7(2, 2), M.in7(2, 3), M.le(2), M.kfl(2, 10)})
         sa.Close()
     End Sub
 End Class
