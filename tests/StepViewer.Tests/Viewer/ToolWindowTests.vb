@@ -109,6 +109,8 @@ Public Class ToolWindowTests
         Assert.Equal({18, 20, 20}, {M.neck, M.nfla, M.nel})
         Assert.Equal({2, 1}, {M.le(5), M.le(11)})
         Assert.Equal({12, 18, 17}, {M.kfl(20, 1), M.kfl(20, 2), M.kfl(20, 3)})
+        ' The cut faces stay marked in le_ngr; cleared for the tests that follow.
+        Array.Clear(M.le_ngr, 0, M.le_ngr.Length)
         cut.Close()
         kn.Close()
     End Sub
