@@ -178,6 +178,8 @@ Public Class eg2
             le(i) = 1
         Next
 
+        eg.Close() : eg.Show()
+
     End Sub
 
     Private Sub Command2_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Command2.Click

@@ -25,6 +25,7 @@ Partial Class eg
         Me.ListView2 = New System.Windows.Forms.ListView()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.Button2 = New System.Windows.Forms.Button()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.SuspendLayout()
         '
@@ -53,12 +54,21 @@ Partial Class eg
         Me.TextBox1.TabIndex = 2
         Me.TextBox1.Text = "0"
         '
+        'Button2
+        '
+        Me.Button2.Location = New System.Drawing.Point(10, 368)
+        Me.Button2.Name = "Button2"
+        Me.Button2.Size = New System.Drawing.Size(176, 23)
+        Me.Button2.TabIndex = 3
+        Me.Button2.Text = "Colour"
+        Me.Button2.UseVisualStyleBackColor = True
+        '
         'Button1
         '
-        Me.Button1.Location = New System.Drawing.Point(10, 368)
+        Me.Button1.Location = New System.Drawing.Point(10, 397)
         Me.Button1.Name = "Button1"
         Me.Button1.Size = New System.Drawing.Size(176, 23)
-        Me.Button1.TabIndex = 3
+        Me.Button1.TabIndex = 4
         Me.Button1.Text = "Create/Change Parts"
         Me.Button1.UseVisualStyleBackColor = True
         '
@@ -66,8 +76,9 @@ Partial Class eg
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(198, 402)
+        Me.ClientSize = New System.Drawing.Size(198, 431)
         Me.Controls.Add(Me.Button1)
+        Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.TextBox1)
         Me.Controls.Add(Me.Label4)
         Me.Controls.Add(Me.ListView2)
@@ -80,5 +91,6 @@ Partial Class eg
     Friend WithEvents ListView2 As ListView
     Friend WithEvents Label4 As Label
     Friend WithEvents TextBox1 As TextBox
+    Friend WithEvents Button2 As Button
     Friend WithEvents Button1 As Button
 End Class

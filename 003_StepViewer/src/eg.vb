@@ -75,6 +75,24 @@ Public Class eg
         Form1.Render2()
     End Sub
 
+    ''' <summary>
+    ''' New colour for the picked part: columns 7-9 hold red, green and blue, column 6 the same
+    ''' colour packed with RGB(), as the imports keep it.
+    ''' </summary>
+    Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
+        If eg_ngr < 1 Or eg_ngr > ngrup Then Exit Sub
+        Dim Dialog As New ColorDialog
+        Dialog.Color = Color.FromArgb(in5(eg_ngr, 7), in5(eg_ngr, 8), in5(eg_ngr, 9))
+        If Dialog.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+            in5(eg_ngr, 7) = Dialog.Color.R
+            in5(eg_ngr, 8) = Dialog.Color.G
+            in5(eg_ngr, 9) = Dialog.Color.B
+            in5(eg_ngr, 6) = RGB(in5(eg_ngr, 7), in5(eg_ngr, 8), in5(eg_ngr, 9))
+            Call neu_listview()
+            Form1.Render2()
+        End If
+    End Sub
+
     ' "Baugruppen erzeugen": eg2 makes a new part or changes the groups.
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         eg2.Show()

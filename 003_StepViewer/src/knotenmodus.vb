@@ -223,6 +223,8 @@ Public Class knotenmodus
     Private Sub Button5_Click_1(sender As Object, e As EventArgs) Handles Button5.Click
         Dim i As Integer
         kantenmodell_modus = 0
+        nelka = 0
+        outside_modus = 0
         ' neck_sim is only set by the reduction, so a positive value means there is a model to
         ' restore.
         If neck_sim > 0 Then

@@ -97,7 +97,7 @@ Public Class meshsimplify
                 ' The form waits until meshsim exits or 1,000,000,000 ms (about 11.6 days) pass;
                 ' on timeout nothing is reloaded.
                 If processA.WaitForExit(1000000000) Then
-                    datei_name = "file2.obj"
+                    datei_name = workdir + "meshlib\file2.obj"
                     sichern_.obj_einladen()
                     ' The new count as a share of the old one, e.g. 800 of 1000 polygons gives 80.
                     prozent_d1 = CInt((nel * 100) / nel_sim)

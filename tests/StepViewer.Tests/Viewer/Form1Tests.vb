@@ -58,14 +58,6 @@ Public Class Form1Tests
         End Get
     End Property
 
-    ' The floats in an engine object's vertex buffer (the stand-in's Buffer keeps its bytes).
-    Private Shared Function Puffer(obj As Object, Optional typ As Type = Nothing) As Single()
-        Dim b = CType((If(typ, obj.GetType())).GetField("_VertexBuffer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), SlimDX.Direct3D11.Buffer)
-        Dim f(b.Data.Length \ 4 - 1) As Single
-        System.Buffer.BlockCopy(b.Data, 0, f, 0, b.Data.Length)
-        Return f
-    End Function
-
     ' Where model point (x, y, z) is on RenderPanel.
     Private Function Bildpunkt(x As Single, y As Single, z As Single) As Drawing.Point
         Dim v As New Vector3((x - M.xe_za) / M.xmaxver, (y - M.ye_za) / M.xmaxver, (z - M.ze_za) / M.xmaxver)
@@ -92,12 +84,6 @@ Public Class Form1Tests
             Next
         Next
         Return Bildpunkt(s(0), s(1), s(2))
-    End Function
-
-    ' Red, green, blue of the first vertex of written triangle t in GeometryData's buffer (PNC: 9 floats).
-    Private Function Farbe(t As Integer) As String
-        Dim f = Puffer(Feld("_ModelGeometry"))
-        Return String.Join(",", {f((t - 1) * 27 + 6), f((t - 1) * 27 + 7), f((t - 1) * 27 + 8)}.Select(Function(x) x.ToString(Globalization.CultureInfo.InvariantCulture)))
     End Function
 
     <Fact>

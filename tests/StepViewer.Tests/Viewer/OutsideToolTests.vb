@@ -50,11 +50,12 @@ Public Class OutsideToolTests
                              ms.TextBox1.Text = "0.5"
                              ms.Button2.PerformClick()
                          End Sub)
-            ' Back in the program's folder, where File > Editor starts editor.exe.
+            ' Back in the program's folder, where File > Editor starts editor.exe on the reloaded file.
             Assert.Equal(app, Directory.GetCurrentDirectory())
         Finally
             ChDir(cwd)
         End Try
+        Assert.True(File.Exists(M.datei_name))
         Assert.InRange(M.nel, 70, 130)
         Assert.True(M.neck < 121)
         Assert.Equal("Old Number of Polygons:    200", ms.Label2.Text)

@@ -53,19 +53,40 @@ Public Class ToolWindowTests
         ziel.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(ziel, {Nothing, EventArgs.Empty})
     End Sub
 
+    ' Runs act, answering its colour dialog with the given colour.
+    Private Shared Sub MitFarbe(farbe As Drawing.Color, act As Action)
+        MitMeldungen(act, Sub(dlg)
+                              If Not TypeOf dlg Is ColorDialog Then Exit Sub
+                              CType(dlg, ColorDialog).Color = farbe
+                              CType(GetType(ColorDialog).GetField("okButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                          End Sub)
+    End Sub
+
     <Fact>
-    Public Sub Parts_ListsGroups_HidesOneAndPicksOne()
+    Public Sub Parts_ListsGroups_ColoursPicksAndHidesOne_AllInPartOne()
         ModellLaden()
         Klick(F1.RibbonButton13)
         Dim eg = CType(Std("eg"), StepViewer.eg)
         Assert.Equal(2, eg.ListView2.Items.Count)
         Assert.Equal({True, False}, {eg.ListView2.Items(0).Checked, eg.ListView2.Items(1).Checked})
         Assert.Equal(Drawing.Color.FromArgb(255, 255, 0).ToArgb(), eg.ListView2.Items(0).SubItems(1).BackColor.ToArgb())
-        eg.ListView2.Items(0).Checked = False
-        Assert.Equal(-1, M.in5(1, 4))
+        ' Part 1 green (Colour), then part 2 picked: part 1 is drawn green.
+        eg.ListView2.Items(0).Selected = True
+        MitFarbe(Drawing.Color.FromArgb(0, 255, 0), Sub() eg.Button2.PerformClick())
+        Assert.Equal({RGB(0, 255, 0), 0, 255, 0}, {M.in5(1, 6), M.in5(1, 7), M.in5(1, 8), M.in5(1, 9)})
+        Assert.Equal(Drawing.Color.FromArgb(0, 255, 0).ToArgb(), eg.ListView2.Items(0).SubItems(1).BackColor.ToArgb())
         eg.ListView2.Items(1).Selected = True
         Assert.Equal(2, M.eg_ngr)
         Assert.Equal(" 2", eg.TextBox1.Text)
+        Assert.Equal("0,1,0", Farbe(1))
+        ' Create/Change Parts, "all elements in part 1": the window lists part 1 alone, both triangles drawn green.
+        eg.Button1.PerformClick()
+        CType(Std("eg2"), StepViewer.eg2).Button3.PerformClick()
+        eg = CType(Std("eg"), StepViewer.eg)
+        Assert.Equal(1, eg.ListView2.Items.Count)
+        Assert.Equal("0,1,0", Farbe(2))
+        eg.ListView2.Items(0).Checked = False
+        Assert.Equal(-1, M.in5(1, 4))
         eg.Close()
     End Sub
 
@@ -104,7 +125,7 @@ Public Class ToolWindowTests
         Assert.Equal({"Model has more than  7.2 bad Nodes!"}, MitMeldungen(Sub() sa.Button2.PerformClick()))
         sa.Close()
         kn.Button5.PerformClick()
-        Assert.Equal({18, 20, 20}, {M.neck, M.nfla, M.nel})
+        Assert.Equal({18, 20, 20, 0, 0}, {M.neck, M.nfla, M.nel, M.nelka, M.outside_modus})
         Assert.Equal({2, 1}, {M.le(5), M.le(11)})
         Assert.Equal({12, 18, 17}, {M.kfl(20, 1), M.kfl(20, 2), M.kfl(20, 3)})
         ' The cut faces stay marked in le_ngr; cleared for the tests that follow.

@@ -4,8 +4,8 @@ Imports M = StepViewer.Module1
 
 ''' <summary>
 ''' What the viewer's job tests share: the default forms, message boxes closed, file dialogs
-''' answered, ribbon clicks, loading a file through the import form as the user does, and a small
-''' MUP model.
+''' answered, ribbon clicks, loading a file through the import form as the user does, a small
+''' MUP model and the drawn buffers.
 ''' </summary>
 Friend Module ViewerKit
     Private ReadOnly Viewer As Assembly = GetType(StepViewer.import).Assembly
@@ -75,8 +75,9 @@ $ZOOM_DX11
         End Get
     End Property
 
-    ' Runs act, closing the message boxes it shows; returns their texts.
-    Friend Function MitMeldungen(act As Action) As List(Of String)
+    ' Runs act, closing the message boxes it shows and handing each other open window's dialog
+    ' (Mono's dialog form's owner) to antwort; returns the messages' texts.
+    Friend Function MitMeldungen(act As Action, Optional antwort As Action(Of Object) = Nothing) As List(Of String)
         Dim texte As New List(Of String)
         Dim t As New Timer With {.Interval = 50}
         AddHandler t.Tick, Sub()
@@ -84,6 +85,8 @@ $ZOOM_DX11
                                    If f.GetType().Name = "MessageBoxForm" Then
                                        texte.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                                        f.Close()
+                                   ElseIf antwort IsNot Nothing Then
+                                       antwort(f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f))
                                    End If
                                Next
                            End Sub
@@ -100,24 +103,13 @@ $ZOOM_DX11
     ' Runs act, answering its file dialogs with the given path (Mono's dialog form and its file
     ' name box) and closing its message boxes.
     Friend Function MitDatei(datei As String, act As Action) As List(Of String)
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                   Dim dlg = f.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
-                                   If TypeOf dlg Is FileDialog Then
-                                       Dim fd = GetType(FileDialog)
-                                       CType(fd.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Control).Text = datei
-                                       CType(fd.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
-                                   End If
-                               Next
-                           End Sub
-        t.Start()
-        Try
-            Return MitMeldungen(act)
-        Finally
-            t.Stop()
-            t.Dispose()
-        End Try
+        Return MitMeldungen(act, Sub(dlg)
+                                     If TypeOf dlg Is FileDialog Then
+                                         Dim fd = GetType(FileDialog)
+                                         CType(fd.GetField("fileNameComboBox", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Control).Text = datei
+                                         CType(fd.GetField("openSaveButton", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dlg), Button).PerformClick()
+                                     End If
+                                 End Sub)
     End Function
 
     Friend Sub Klick(item As Object)
@@ -140,6 +132,20 @@ $ZOOM_DX11
                                 imp.Button1.PerformClick()
                                 If Not imp.IsDisposed Then imp.Close()
                             End Sub)
+    End Function
+
+    ' The floats in an engine object's vertex buffer (the stand-in's Buffer keeps its bytes).
+    Friend Function Puffer(obj As Object, Optional typ As Type = Nothing) As Single()
+        Dim b = CType((If(typ, obj.GetType())).GetField("_VertexBuffer", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(obj), SlimDX.Direct3D11.Buffer)
+        Dim f(b.Data.Length \ 4 - 1) As Single
+        System.Buffer.BlockCopy(b.Data, 0, f, 0, b.Data.Length)
+        Return f
+    End Function
+
+    ' Red, green, blue of the first vertex of Form1's drawn triangle t in GeometryData's buffer (PNC: 9 floats).
+    Friend Function Farbe(t As Integer) As String
+        Dim f = Puffer(GetType(StepViewer.Form1).GetField("_ModelGeometry", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(F1))
+        Return String.Join(",", {f((t - 1) * 27 + 6), f((t - 1) * 27 + 7), f((t - 1) * 27 + 8)}.Select(Function(x) x.ToString(Globalization.CultureInfo.InvariantCulture)))
     End Function
 
     ' Writes the MUP model as teil.mup in dir and loads it.
