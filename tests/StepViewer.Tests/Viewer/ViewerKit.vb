@@ -75,8 +75,9 @@ $ZOOM_DX11
         End Get
     End Property
 
-    ' Runs act, closing the message boxes it shows and handing each other open window's dialog
-    ' (Mono's dialog form's owner) to antwort; returns the messages' texts.
+    ' Runs act, closing the message boxes it shows; for every other open window, antwort gets the
+    ' dialog that the window shows (the owner of Mono's dialog form, else Nothing). Returns the
+    ' messages' texts.
     Friend Function MitMeldungen(act As Action, Optional antwort As Action(Of Object) = Nothing) As List(Of String)
         Dim texte As New List(Of String)
         Dim t As New Timer With {.Interval = 50}
