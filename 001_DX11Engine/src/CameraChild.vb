@@ -69,6 +69,7 @@ Public Class CameraChild
         Set(value As Boolean)
             _ProjOrtho = value
             UpdateProjection()
+            UpdateRotation()
         End Set
     End Property
 
@@ -77,8 +78,8 @@ Public Class CameraChild
             Return _Zoom
         End Get
         Set(value As Single)
-            ' Negative values become 0.1, and values above _FarZ are capped.
-            If value < 0 Then
+            ' Values of zero or below become 0.1, and values above _FarZ are capped.
+            If value <= 0 Then
                 value = 0.1F
             ElseIf value > _FarZ Then
                 value = _FarZ
@@ -163,6 +164,10 @@ Public Class CameraChild
     End Sub
 
     Private Sub UpdateProjection()
+        If _ClientHeight <= 0 Then
+            UpdateView()
+            Return
+        End If
         _Aspect = CSng(_ClientWidth) / CSng(_ClientHeight)
         _FovY = 0.7853982F
 
