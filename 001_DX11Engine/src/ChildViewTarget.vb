@@ -178,6 +178,7 @@ Public Class ChildViewTarget
         ' The quad lives in an immutable default-usage buffer, so moving it means rebuilding the
         ' buffer.
         If Not _VertexBuffer Is Nothing Then _VertexBuffer.Dispose()
+        _VertexBuffer = Nothing
         _NdcTop = 1.0F - vHt * childOrigin.Y
         _NdcLeft = -1.0F + vWd * childOrigin.X
         _NdcHeight = vHt * _ViewPort.Height
