@@ -46,7 +46,7 @@ Public Class DepthStencilTarget
     Public Sub New(ByVal dX11Device As DX11Device, ByVal description As Texture2DDescription)
         _LastError = EngineResultType.EngineResult.OK
 
-        If dX11Device Is Nothing Then
+        If dX11Device Is Nothing OrElse dX11Device.D3D11Device Is Nothing Then
             _LastError = EngineResultType.EngineResult.InvalidDevice
             Console.WriteLine("DepthStencilTarget.New: Invalid device.")
             Exit Sub
@@ -138,7 +138,10 @@ Public Class DepthStencilTarget
     End Function
 
     Private Sub ReleaseComObjects()
-        If _DepthStencilView IsNot Nothing Then _DepthStencilView.Dispose()
+        If _DepthStencilView IsNot Nothing Then
+            _DepthStencilView.Dispose()
+            _DepthStencilView = Nothing
+        End If
     End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
