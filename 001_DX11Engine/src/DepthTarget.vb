@@ -137,6 +137,7 @@ Public Class DepthTarget
     Private Sub ReleaseComObjects()
         'Release COM objects.
         If _DepthStencilView IsNot Nothing Then _DepthStencilView.Dispose()
+        _DepthStencilView = Nothing
     End Sub
 
     Protected Overrides Sub Dispose(disposing As Boolean)
