@@ -137,10 +137,16 @@ Public Class Direct2DTarget
         End If
 
         Dim toBeRenderedBlock As ShaderResourceView = Nothing
+        Dim acquired As Boolean = False
         Try
             ' Key 0 with a 100 ms timeout. Both devices use key 0, so the Direct3D 11 side takes
             ' the shared texture only while the 2D side is not holding it.
-            _D3D11Mutex.Acquire(0, 100)
+            If _D3D11Mutex.Acquire(0, 100) <> SlimDX.ResultCode.Success Then
+                _LastError = EngineResultType.EngineResult.Exception
+                Debug.Print("Direct2DTarget.Draw: Shared texture not acquired.")
+                Exit Sub
+            End If
+            acquired = True
             ' A new view is created for each draw and disposed in Finally, so no view outlives the
             ' texture that OnResize recreates.
             toBeRenderedBlock = New ShaderResourceView(_D3D11Device, _D3D11Texture)
@@ -153,7 +159,7 @@ Public Class Direct2DTarget
             Debug.Print("Direct2DTarget.Apply: Error: " & ex.ToString)
         Finally
             If toBeRenderedBlock IsNot Nothing Then toBeRenderedBlock.Dispose()
-            _D3D11Mutex.Release(0)
+            If acquired Then _D3D11Mutex.Release(0)
         End Try
     End Sub
 
@@ -161,7 +167,10 @@ Public Class Direct2DTarget
         Try
             ' Drawing on D2DTarget belongs between Request2DSurface and Release2DSurface. Failures
             ' are only recorded in LastError, so callers learn of them by checking it.
-            _D3D10Mutex.Acquire(0, 100)
+            If _D3D10Mutex.Acquire(0, 100) <> SlimDX.ResultCode.Success Then
+                _LastError = EngineResultType.EngineResult.Exception
+                Console.WriteLine("Direct2DTarget.Request2DSurface: Shared texture not acquired.")
+            End If
         Catch ex As Exception
             _LastError = EngineResultType.EngineResult.Exception
             Console.WriteLine("Direct2DTarget.Request2DSurface: Error: " & ex.ToString)

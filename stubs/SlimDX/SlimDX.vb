@@ -19,8 +19,23 @@ Namespace SlimDX
         End Sub
     End Class
 
-    ''' <summary>Stand-in: the HRESULT a call returns; the callers read none of it.</summary>
-    Public Class Result
+    ''' <summary>Stand-in: the HRESULT a call returns; the stand-in's calls all succeed (code 0).</summary>
+    Public Structure Result
+        Public Code As Integer
+        Public Shared Operator =(a As Result, b As Result) As Boolean
+            Return a.Code = b.Code
+        End Operator
+        Public Shared Operator <>(a As Result, b As Result) As Boolean
+            Return a.Code <> b.Code
+        End Operator
+    End Structure
+
+    Public NotInheritable Class ResultCode
+        Public Shared ReadOnly Property Success As Result
+            Get
+                Return New Result
+            End Get
+        End Property
     End Class
 
     Public Structure Rational
