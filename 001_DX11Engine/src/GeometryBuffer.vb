@@ -176,7 +176,7 @@ Public Class GeometryBuffer
 			Console.WriteLine("GeometryBuffer.CreateVertexBuffer: Invalid array.")
 			Return
 		End If
-		If _VertexBuffer IsNot Nothing Then _VertexBuffer.Dispose()
+		If _VertexBuffer IsNot Nothing Then _VertexBuffer.Dispose() : _VertexBuffer = Nothing
 		_Layout = layout
 		_VertexStrideSize = CustomVertex.StrideSize(layout)
 		' Floating division, then CInt rounds to nearest with ties to even: with a stride of 24,
@@ -228,7 +228,7 @@ Public Class GeometryBuffer
 				Console.WriteLine("GeometryBuffer.CreateIndexBuffer: Invalid format.")
 				Return
 		End Select
-		If _IndexBuffer IsNot Nothing Then _IndexBuffer.Dispose()
+		If _IndexBuffer IsNot Nothing Then _IndexBuffer.Dispose() : _IndexBuffer = Nothing
 		_IndexFormat = format
 		' Two bytes per R16_UInt index, four per R32_UInt: 36 bytes as R16_UInt give 18 indices.
 		_IndexLength = CInt(indexArray.Length / size)
