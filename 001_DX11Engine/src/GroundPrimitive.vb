@@ -44,6 +44,8 @@ Public Class GroundPrimitive
             End If
             ' Create the index buffer
             If Not CreateIndexBuffer(xColumns, zRows) Then
+                _VertexBuffer.Dispose()
+                _VertexBuffer = Nothing
                 Return
             End If
             ' Associate with the DX11Device's Disposing event
