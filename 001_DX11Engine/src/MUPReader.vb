@@ -330,7 +330,13 @@ Public MustInherit Class MUPReader
             Exit Sub
         End If
 
-        ' Relies on NGRData holding at least one group after a successful read.
+        If NGRData.Length = 0 Then
+            _MupError = MUPError.NoGroup
+            _LastError = EngineResultType.EngineResult.InvalidFileFormat
+            Exit Sub
+        End If
+
+        ' NGRData holds at least one group at this point.
         Dim elementType As Integer = NGRData(0).Field3
 
         ' Set 2D dimension flag (LINE2)
@@ -593,6 +599,7 @@ Public MustInherit Class MUPReader
         Dim reader As StreamReader = Nothing
 
         Dim mupLine As String
+        Dim pendingLine As String = Nothing
         Dim mupProgress As Single
         Dim tempSingle As Single
 
@@ -622,8 +629,13 @@ Public MustInherit Class MUPReader
         Try
             fs = New FileStream(_MupFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
             reader = New StreamReader(fs)
-            Do While Not reader.EndOfStream
-                mupLine = reader.ReadLine
+            Do While pendingLine IsNot Nothing OrElse Not reader.EndOfStream
+                If pendingLine IsNot Nothing Then
+                    mupLine = pendingLine
+                    pendingLine = Nothing
+                Else
+                    mupLine = reader.ReadLine
+                End If
 
                 ' Markers are matched against the whole line exactly and case-sensitively. A
                 ' marker with leading or trailing spaces is treated like any other unrecognised
@@ -806,8 +818,8 @@ Public MustInherit Class MUPReader
                         ZOOMData.Ydistance = Val(reader.ReadLine)  ' DISTANCE Y
                         ZOOMData.Zdistance = Val(reader.ReadLine)  ' DISTANCE Z
                         ' This line has already been consumed. If it is neither " 0" nor " 1" it
-                        ' is dropped and never tested as a block marker, and the remaining
-                        ' optional $ZOOM values keep their earlier contents.
+                        ' is handed back to the main loop to be tested as a block marker, and the
+                        ' remaining optional $ZOOM values keep their earlier contents.
                         mupLine = reader.ReadLine
                         If mupLine = " 0" Or mupLine = " 1" Then
                             ZOOMData.Bela_darstellen = Val(mupLine)
@@ -816,7 +828,7 @@ Public MustInherit Class MUPReader
                             mupLine = reader.ReadLine
                             ' The factor lines are taken only when the line begins with a space
                             ' followed by 0 or a dot. Any other text ends the $ZOOM block after
-                            ' the two flag lines.
+                            ' the two flag lines and is handed back to the main loop.
                             If Mid(mupLine, 1, 2) = " 0" Or Mid(mupLine, 1, 2) = " ." Then
                                 ZOOMData.Knotenlast_faktor = Val(mupLine)
                                 mupLine = reader.ReadLine
@@ -825,7 +837,11 @@ Public MustInherit Class MUPReader
                                 ZOOMData.Knotenpunkt_faktor = Val(mupLine)
                                 mupLine = reader.ReadLine
                                 ZOOMData.Kanten_darstellen = Val(mupLine)
+                            Else
+                                pendingLine = mupLine
                             End If
+                        Else
+                            pendingLine = mupLine
                         End If
                     Case "$MARKUP"        ' Markups
                         blockMarkup = True
