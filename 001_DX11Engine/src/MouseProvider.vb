@@ -69,7 +69,7 @@ Public Class MouseProvider
 		'Initialize control variables
 		_Data.Center = Center(Cursor.Clip.Width, Cursor.Clip.Height)
 		Cursor.Position = _Data.Center
-		_Data.Position = _Data.Center
+		_Data.Position = control.PointToClient(_Data.Center)
 		_Data.PositionDelta = _Data.Center
 
 	End Sub
