@@ -368,6 +368,7 @@ Public Class Scene
         If Not MyBase.disposed Then
             If disposing Then
                 ' Free other state (managed objects).
+                If _DX11Device IsNot Nothing Then RemoveHandler _DX11Device.Disposing, AddressOf Dispose
                 If _OutputMergerZTestOverlay IsNot Nothing Then _OutputMergerZTestOverlay.Dispose()
                 If _OutputMergerZTestDisabled IsNot Nothing Then _OutputMergerZTestDisabled.Dispose()
                 If _OutputMergerZTestEnabled IsNot Nothing Then _OutputMergerZTestEnabled.Dispose()
