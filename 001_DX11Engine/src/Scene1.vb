@@ -934,6 +934,9 @@ Public Class Scene1
                 If _RasterizerModeSolidCw IsNot Nothing Then CType(_RasterizerModeSolidCw, IDisposable).Dispose()
                 If _RasterizerModeSolidCcw IsNot Nothing Then CType(_RasterizerModeSolidCcw, IDisposable).Dispose()
 
+                'detach shared device dispose
+                If _DX11Device IsNot Nothing Then RemoveHandler _DX11Device.Disposing, AddressOf Dispose
+
                 'managed
                 If _ShaderManagement IsNot Nothing Then _ShaderManagement.Dispose()
 
