@@ -524,6 +524,8 @@ Public Class Scene2
 
             ' Every field is checked for Nothing because the constructor may have returned before
             ' creating it.
+            If Not (_DX11Device Is Nothing) Then RemoveHandler _DX11Device.Disposing, AddressOf Dispose
+
             If Not (_TextureManagement Is Nothing) Then _TextureManagement.Dispose()
 
             If Not (_OutputMergerZTestOverlay Is Nothing) Then _OutputMergerZTestOverlay.Dispose()
