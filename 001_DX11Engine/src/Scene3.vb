@@ -697,7 +697,10 @@ Public Class Scene3
     Private Function LoadCubeMap(cubeMap As String) As Boolean
         ' An empty or Nothing path is ignored, and the current cube map stays in use.
         If cubeMap <> "" Then
-            If _CubeMapSRV IsNot Nothing Then _CubeMapSRV.Dispose()
+            If _CubeMapSRV IsNot Nothing Then
+                _CubeMapSRV.Dispose()
+                _CubeMapSRV = Nothing
+            End If
             Try
                 _CubeMapSRV = ShaderResourceView.FromFile(_DX11Device.D3D11Device, cubeMap)
                 _CubeMapFile = cubeMap
@@ -723,6 +726,7 @@ Public Class Scene3
         ' last; the base class is always called.
         If Not Me.disposed Then
             If disposing Then
+                If _DX11Device IsNot Nothing Then RemoveHandler _DX11Device.Disposing, AddressOf Me.Dispose
                 If _TextureManagement IsNot Nothing Then _TextureManagement.Dispose()
                 If Me._OutputMergerZTestOverlay IsNot Nothing Then Me._OutputMergerZTestOverlay.Dispose()
                 If Me._OutputMergerZTestDisabled IsNot Nothing Then Me._OutputMergerZTestDisabled.Dispose()
