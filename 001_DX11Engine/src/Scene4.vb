@@ -662,6 +662,8 @@ Public Class Scene4
 
         If _DeviceSwapChain IsNot Nothing Then _DeviceSwapChain.Dispose()
 
+        If _DX11Device IsNot Nothing Then RemoveHandler _DX11Device.Disposing, AddressOf Me.Dispose
+
       End If
     End If
     MyBase.Dispose(disposing)
