@@ -1466,6 +1466,10 @@ Public Class Scene5
         If (Not Me.disposed) Then
             If (disposing) Then
 
+                If _DX11Device IsNot Nothing Then
+                    RemoveHandler _DX11Device.Disposing, AddressOf Dispose
+                End If
+
                 If _SolidBrush IsNot Nothing Then
                     _SolidBrush.Dispose()
                 End If
