@@ -297,7 +297,12 @@ Public Class ShaderManagement
         ' Signatures are keyed by vertex shader name, not by layout name.
         If Me._DicInputSignature.TryGetValue(vShaderName, pInputSignature) Then
             Dim pNewInputLayout As InputLayout
-            pNewInputLayout = New InputLayout(Me._D3D11Device, pInputSignature, pLayoutDescription)
+            Try
+                pNewInputLayout = New InputLayout(Me._D3D11Device, pInputSignature, pLayoutDescription)
+            Catch ex As Exception
+                pNewInputLayout = Nothing
+                Console.WriteLine("ShaderManagement: Error: " & key & " - " & ex.Message)
+            End Try
             If pNewInputLayout Is Nothing Then
                 Me._LastError = EngineResultType.EngineResult.InputLayoutCreationFailed
                 Console.WriteLine("ShaderManagement: Error: Failed to create InputLayout " & key & ".")
