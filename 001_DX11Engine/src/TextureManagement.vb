@@ -34,13 +34,13 @@ Public Class TextureManagement
         If Not disposed Then
             If disposing Then
                 ' Disposes every view still stored in either dictionary.
-                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicDiffuseMap
+                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In If(_DicDiffuseMap, New Dictionary(Of String, ShaderResourceView)())
                     If kvp.Value IsNot Nothing Then
                         kvp.Value.Dispose()
                     End If
                 Next
                 ' Release com objects
-                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicNormalMap
+                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In If(_DicNormalMap, New Dictionary(Of String, ShaderResourceView)())
                     If kvp.Value IsNot Nothing Then
                         kvp.Value.Dispose()
                     End If
@@ -90,6 +90,9 @@ Public Class TextureManagement
         End If
     End Sub
     Public Sub RemoveAllDiffuseMaps()
+        For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicDiffuseMap
+            If kvp.Value IsNot Nothing Then kvp.Value.Dispose()
+        Next
         _DicDiffuseMap.Clear()
         If _Verbose Then _
             Console.WriteLine("TextureManagement: All diffuse maps removed.")
@@ -99,6 +102,7 @@ Public Class TextureManagement
     ''' </summary>
     Public Sub RemoveDiffuseMap(key As String)
         If _DicDiffuseMap.ContainsKey(key) Then
+            If _DicDiffuseMap(key) IsNot Nothing Then _DicDiffuseMap(key).Dispose()
             _DicDiffuseMap.Remove(key)
             If _Verbose Then _
                 Console.WriteLine("TextureManagement: Diffuse map " + key + " removed.")
@@ -122,12 +126,16 @@ Public Class TextureManagement
         End If
     End Sub
     Public Sub RemoveAllNormalMaps()
+        For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicNormalMap
+            If kvp.Value IsNot Nothing Then kvp.Value.Dispose()
+        Next
         _DicNormalMap.Clear()
         If _Verbose Then _
             Console.WriteLine("TextureManagement: All normal maps removed.")
     End Sub
     Public Sub RemoveNormalMap(key As String)
         If _DicNormalMap.ContainsKey(key) Then
+            If _DicNormalMap(key) IsNot Nothing Then _DicNormalMap(key).Dispose()
             _DicNormalMap.Remove(key)
             If _Verbose Then _
                 Console.WriteLine("TextureManagement: Normal map " + key + " removed.")
