@@ -132,9 +132,11 @@ Public Class TextureTarget
     Private Sub ReleaseComObjects()
         If _SRV IsNot Nothing Then
             _SRV.Dispose()
+            _SRV = Nothing
         End If
         If _RTV IsNot Nothing Then
             _RTV.Dispose()
+            _RTV = Nothing
         End If
     End Sub
 
@@ -153,6 +155,8 @@ Public Class TextureTarget
         If CreateTextureViews() = False Then
             ' Replaces the RenderTargetCreationFailed code that CreateTextureViews has just set.
             _LastError = EngineResultType.EngineResult.RenderTargetResizeFailed
+            _ViewPort = New Viewport()
+            Exit Sub
         End If
 
         'View Port
