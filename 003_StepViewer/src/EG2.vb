@@ -43,11 +43,11 @@ Public Class eg2
 
                         k_w = kfl(n1w, 10)
 
-                        le(k_w) = ngr
                         in5(ngr, 1) = in5(le(k_w), 1)
                         in5(ngr, 2) = in5(le(k_w), 2)
                         in5(ngr, 3) = in5(le(k_w), 3)
                         in5(ngr, 6) = in5(le(k_w), 6)
+                        le(k_w) = ngr
 
                     End If
 
