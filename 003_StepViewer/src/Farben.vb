@@ -7,7 +7,9 @@ Public Class Farben
         ' 255 shows as red.
         icolorModell = RGB(i1_modell, i2_modell, i3_modell)
         Button1.BackColor = ColorTranslator.FromWin32(icolorModell)
-        Button3.BackColor = ColorTranslator.FromWin32(icolorModell)
+        If i1_hintergrund >= 0 And i2_hintergrund >= 0 And i3_hintergrund >= 0 Then
+            Button3.BackColor = ColorTranslator.FromWin32(RGB(i1_hintergrund, i2_hintergrund, i3_hintergrund))
+        End If
         ' Any language value from 0 upward switches the labels to English.
         If language > -1 Then
             Me.Text = "Colors"
