@@ -141,11 +141,17 @@ Partial Public Class Form1
                 n = in7(i, 1)
                 N1 = in7(i, 2)
                 n2 = in7(i, 3)
-                ' This path always averages three nodes, and it applies the same centre and scale
-                ' as the zoom path.
-                xv = (din8(n, 1) + din8(N1, 1) + din8(n2, 1)) / 3 - xe_za
-                yv = (din8(n, 2) + din8(N1, 2) + din8(n2, 2)) / 3 - ye_za
-                zv = (din8(n, 3) + din8(N1, 3) + din8(n2, 3)) / 3 - ze_za
+                ' This path treats two-node elements like the zoom path does, and it applies the
+                ' same centre and scale as the zoom path.
+                If n2 > 0 Then
+                    xv = (din8(n, 1) + din8(N1, 1) + din8(n2, 1)) / 3 - xe_za
+                    yv = (din8(n, 2) + din8(N1, 2) + din8(n2, 2)) / 3 - ye_za
+                    zv = (din8(n, 3) + din8(N1, 3) + din8(n2, 3)) / 3 - ze_za
+                Else
+                    xv = (din8(n, 1) + din8(N1, 1)) / 2 - xe_za
+                    yv = (din8(n, 2) + din8(N1, 2)) / 2 - ye_za
+                    zv = (din8(n, 3) + din8(N1, 3)) / 2 - ze_za
+                End If
 
                 xv = xv / xmaxver
                 yv = yv / xmaxver
@@ -356,8 +362,9 @@ Partial Public Class Form1
         fs3.WriteLine("0.001")
         ' When neck is 0, the recent-file list is written unchanged.
         If neck = 0 Then GoTo 113
-        ' With five entries the oldest one is dropped, so at most five are kept.
-        If meintrag = 5 Then
+        ' With five entries and a file not yet listed, the oldest one is dropped, so at most five
+        ' are kept.
+        If meintrag = 5 AndAlso Not eintrag_vorhanden() Then
             meintrag = 4
             For i = 1 To 4
                 meineintrag(i) = meineintrag(i + 1)
@@ -405,6 +412,13 @@ Partial Public Class Form1
 
         fs3.Close()
     End Sub
+    Private Function eintrag_vorhanden() As Boolean
+        Dim j As Integer
+        For j = 1 To meintrag
+            If Trim(meineintrag(j)) = Trim(meansdatei) Then Return True
+        Next
+        Return False
+    End Function
     Public Sub color_sichern()
 
         Dim pfad As String = System.AppDomain.CurrentDomain.BaseDirectory
@@ -540,6 +554,8 @@ Partial Public Class Form1
     Public Sub edge_modus_aktivieren()
         Dim i, i1, i2, i3, i5, i6 As Integer
 
+        If edge_modus_an <> 1 Then
+
         ' If column 4 still matches column 1 at the first and last face, column 4 is first filled
         ' with the face index, so each face becomes its own edge group.
         If in7(1, 1) = in7(1, 4) And in7(nfla, 1) = in7(nfla, 4) Then
@@ -576,6 +592,7 @@ Partial Public Class Form1
             in5(i2, 6) = in55(i3, 6)
 
         Next
+        End If
         flaechen_modus = 0
         knoten_modus = 0
         eg_modus = 1
