@@ -48,7 +48,7 @@ Partial Public Class Form1
                         End If
                     End If
                     If xzent_weg < 0 Then
-                        If xzent_weg < wert_max Then
+                        If xzent_weg < -Math.Abs(wert_max) Then
                             GoTo nchste
                         End If
                     End If
@@ -68,7 +68,7 @@ Partial Public Class Form1
                         End If
                     End If
                     If yzent_weg < 0 Then
-                        If yzent_weg < wert_max Then
+                        If yzent_weg < -Math.Abs(wert_max) Then
                             GoTo nchste
                         End If
                     End If
@@ -86,7 +86,7 @@ Partial Public Class Form1
                         End If
                     End If
                     If zzent_weg < 0 Then
-                        If zzent_weg < wert_max Then
+                        If zzent_weg < -Math.Abs(wert_max) Then
                             GoTo nchste
                         End If
                     End If
@@ -189,6 +189,8 @@ nchste:
             myGraphics = Me.RenderPanel.CreateGraphics()
             MyPen = New Pen(System.Drawing.Color.Blue, 1)
             myGraphics.DrawRectangle(MyPen, myRectangle)
+            MyPen.Dispose()
+            myGraphics.Dispose()
         End If
     End Sub
     ''' <summary>
