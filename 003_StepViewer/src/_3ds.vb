@@ -140,13 +140,13 @@ Public Class _3ds
             VertexObj = SubObjectObj.VertexArray(j)
             ListBox_Vertex.Items.Add("V" & j & ": (" & Format(VertexObj.X, "##,##0.00") & ", " & Format(VertexObj.Y, "##,##0.00") & ", " & Format(VertexObj.Z, "##,##0.00") & ")")
         Next
-        ListBox_Vertex.SelectedIndex = 0
+        If ListBox_Vertex.Items.Count > 0 Then ListBox_Vertex.SelectedIndex = 0
 
         For j = 0 To SubObjectObj.TriangleArray.Count - 1
             TriangleObj = SubObjectObj.TriangleArray(j)
             ListBox_Triangle.Items.Add("T" & j + 1 & ": (" & TriangleObj.V1 & ", " & TriangleObj.V2 & ", " & TriangleObj.V3 & ")")
         Next
-        ListBox_Triangle.SelectedIndex = 0
+        If ListBox_Triangle.Items.Count > 0 Then ListBox_Triangle.SelectedIndex = 0
     End Sub
     ''' <summary>
     ''' Flattens all sub-objects into one 1-based node table din8 and element table in7, with one
