@@ -181,6 +181,7 @@ man2:
         Dim dummy As String
 
         myReader = New StreamReader(meansfile)
+        Try
 
         dummy = myReader.ReadLine()
         datei_name = dummy
@@ -203,8 +204,10 @@ man2:
             End If
         Next j
 
-        ' The reader is closed before the follow-up calls run.
-        myReader.Close()
+        Finally
+            ' The reader is closed before the follow-up calls run.
+            myReader.Close()
+        End Try
 
         wert = 1
         Call sichern_.einladen()
