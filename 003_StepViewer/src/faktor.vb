@@ -35,6 +35,7 @@ Public Class faktor
             ' Val reads only a point as decimal separator, so "2,5" becomes "2.5" and then 2.5.
             ' Only the first comma is replaced.
             coor_faktor = Val(faktor_text)
+            If o2.Checked = True And coor_faktor = 0 Then Exit Sub
 
             Dim xn_n As Single
 
@@ -131,11 +132,17 @@ Public Class faktor
             End If
 
             ' With CheckBox1 on, only the nodes listed in ibe(1..nber) are changed. Otherwise
-            ' nodes 1..neck are changed.
+            ' the nodes from the from/to fields are changed.
+            Dim j_start As Integer = 1
             nn = neck
-            If CheckBox1.Checked = True Then nn = nber
+            If CheckBox1.Checked = True Then
+                nn = nber
+            Else
+                j_start = Math.Max(CInt(Val(o11.Text)), 1)
+                nn = Math.Min(CInt(Val(o12.Text)), neck)
+            End If
 
-            For j = 1 To nn
+            For j = j_start To nn
                 i = j
                 If CheckBox1.Checked = True Then i = ibe(j)
                 ' A node that is one of the first three nodes of an element whose group has a
@@ -161,8 +168,8 @@ Public Class faktor
                     If o9.Checked = True Then din8(i, 2) = (din8(i, 2) + ye_z) * coor_faktor
                     If o10.Checked = True Then din8(i, 3) = (din8(i, 3) + ze_z) * coor_faktor
                 End If
-                ' A factor of 0, which includes empty or unreadable text, makes division give
-                ' infinite or NaN coordinates.
+                ' A factor of 0, which includes empty or unreadable text, is not accepted for
+                ' division above.
                 If o2.Checked = True Then
                     If o8.Checked = True Then din8(i, 1) = (din8(i, 1) + xe_z) / coor_faktor
                     If o9.Checked = True Then din8(i, 2) = (din8(i, 2) + ye_z) / coor_faktor
