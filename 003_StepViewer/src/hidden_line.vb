@@ -513,8 +513,8 @@ Public Class hidden_line
         Dim i1, i2, i3, j1, j2, j3 As Integer
         Dim zahl3 As Integer
         Dim zahl33 As Integer
-        Dim zahl1 As Single
-        Dim zahl2 As Single
+        Dim zahl1 As Decimal
+        Dim zahl2 As Decimal
         Dim hethe As Integer
         hethe = 0
         k3 = 3
@@ -544,11 +544,11 @@ Public Class hidden_line
 6664:       zahl33 = 1
             If (zahl33 = 1) Then
                 'positive Zahlen
-                zahl1 = Val(kxx)
-                zahl2 = Val(kxx1)
+                zahl1 = CDec(Replace(kxx, " ", ""))
+                zahl2 = CDec(Replace(kxx1, " ", ""))
                 If (zahl2 > zahl1) Then
-                    zahl1 = Val(kxx1)
-                    zahl2 = Val(kxx)
+                    zahl1 = CDec(Replace(kxx1, " ", ""))
+                    zahl2 = CDec(Replace(kxx, " ", ""))
                 End If
                 ' Keys of equal numeric value count as the same edge even when their text differs.
                 If (zahl2 * 100 / zahl1 = 100) Then
