@@ -28,7 +28,7 @@ Partial Public Class import
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
 
-        If Mid$(txtDirectory.Text, Len(txtDirectory.Text), 1) = "\" Then
+        If txtDirectory.Text.EndsWith("\") Then
             datei_name = txtDirectory.Text + lstFiles.SelectedItem
         Else
             datei_name = txtDirectory.Text + "\" + lstFiles.SelectedItem
@@ -272,7 +272,7 @@ Partial Public Class import
         datei.WriteLine(text1)
         datei.WriteLine("TRI3S")
         datei.WriteLine("10")
-        datei.WriteLine(Str("0.01"))
+        datei.WriteLine(Str(0.01))
         datei.WriteLine("0")
         datei.WriteLine("0")
         datei.WriteLine("0")
@@ -407,6 +407,7 @@ Partial Public Class import
             End If
             If einlesen_abbrechen = 2 Then Exit Do
         Loop
+        reader.Close()
 
         ProgressBar1.Value = 150000
         ' neck_neu counts the nodes added by this form instance. If none were added, e.g. a binary
@@ -414,6 +415,7 @@ Partial Public Class import
         ' does on any error.
         If neck_neu > 0 Then
             For i = 1 To ngrup
+                If i <> 1 And i <> ngrup Then Continue For
                 farbwert = in5(i, 6)
                 ' Splits the value as red*65536 + green*256 + blue, e.g. 16776960 gives 255, 255,
                 ' 0. RGB() packs red into the low byte instead, so 16776960 becomes 65535.
@@ -432,6 +434,7 @@ Partial Public Class import
             Exit Sub
         End If
 FehlerBehandlung:
+        If reader IsNot Nothing Then reader.Close()
         Call stl_binaer_importieren()
     End Sub
 
