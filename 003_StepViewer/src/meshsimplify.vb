@@ -15,18 +15,18 @@ Public Class meshsimplify
     Private Sub meshsimplify_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If wert_simplify = 0 Then wert_simplify = 0.8
         TextBox1.Text = (Str(wert_simplify))
-        ' The TrackBar accepts only 1 to 10, so a factor above 1.0 or below 0.1 throws here; 0.8
-        ' gives 8.
-        TrackBar1.Value = CInt(wert_simplify * 10)
+        ' The TrackBar accepts only 1 to 10, so a factor above 1.0 or below 0.1 is held at the
+        ' nearest end; 0.8 gives 8.
+        TrackBar1.Value = Math.Max(TrackBar1.Minimum, Math.Min(TrackBar1.Maximum, CInt(wert_simplify * 10)))
         If msimplification > 0 Then
             Label2.Text = "Start Number of Polygons:   " + Str(nel_sim)
             Label5.Text = "Start Number of Nodes:   " + Str(neck_sim)
             Label3.Text = "New Number of Polygons: " + Str(nel)
             Label4.Text = "New Number of Nodes: " + Str(neck)
-            ' The / operator works in Double, so a zero count gives Infinity or NaN here rather
-            ' than an exception.
-            Label6.Text = "Difference: " + Str(nel_sim - nel) + " = " + Str((nel_sim * 100) / nel) + " %"
-            Label7.Text = "Difference: " + Str(neck_sim - neck) + " = " + Str((neck_sim * 100) / neck) + " %"
+            ' The new count as a share of the old one, as shown after the run; the run sets
+            ' nel_sim and neck_sim from non-zero counts.
+            Label6.Text = "Difference: " + Str(nel_sim - nel) + " = " + Str(CInt((nel * 100) / nel_sim)) + " %"
+            Label7.Text = "Difference: " + Str(neck_sim - neck) + " = " + Str(CInt((neck * 100) / neck_sim)) + " %"
         Else
             Label2.Text = "Start Number of Polygons:   " + Str(nel)
             Label5.Text = "Start Number of Nodes:   " + Str(neck)
@@ -119,6 +119,7 @@ Public Class meshsimplify
                     End If
                 End If
             End If
+            processA.Dispose()
         End With
         ChDir(workdir)
     End Sub
