@@ -135,6 +135,7 @@ Public Class messen
         If bemassung_an = 1 Then
             nfla = nfla - 2
             ngrup = ngrup - 1
+            neck = neck - 2
         End If
         bemassung_an = 0
 
@@ -154,18 +155,19 @@ Public Class messen
 
         Dim punkt1 As Integer = messpunkte(1)
         Dim punkt2 As Integer = messpunkte(2)
-        ' The previous arrow's two faces and one group are dropped by lowering the counts, which
-        ' holds only while they are still the last entries.
+        ' The previous arrow's two faces, two helper nodes and one group are dropped by lowering
+        ' the counts, which holds only while they are still the last entries.
         If bemassung_an = 1 Then
             nfla = nfla - 2
             ngrup = ngrup - 1
+            neck = neck - 2
         End If
 
         bemassung_an = 1
         Dim fak6 As Single
-        ' The scale is the square root of the dot product of the two point vectors divided by 300;
-        ' a dot product of 90000 gives an offset of 1 on each axis.
-        fak6 = Math.Sqrt(din8(punkt1, 1) * din8(punkt2, 1) + din8(punkt1, 2) * din8(punkt2, 2) + din8(punkt1, 3) * din8(punkt2, 3)) / 20
+        ' The scale is the square root of the absolute dot product of the two point vectors divided
+        ' by 300; a dot product of 90000 gives an offset of 1 on each axis.
+        fak6 = Math.Sqrt(Math.Abs(din8(punkt1, 1) * din8(punkt2, 1) + din8(punkt1, 2) * din8(punkt2, 2) + din8(punkt1, 3) * din8(punkt2, 3))) / 20
         fak6 = fak6 / 15
 
         neck = neck + 1
