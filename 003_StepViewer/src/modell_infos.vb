@@ -23,7 +23,7 @@ Public Class modell_infos
             Me.Label3.Text = "Number of Elements:"
             Me.Label4.Text = "Number of Nodes:"
             Me.Label5.Text = "Number of Element Groups:"
-            Me.Label6.Text = "Number of Surfaces"
+            Me.Label6.Text = "Number of Edge Lines:"
             Me.Label7.Text = "SHEL3 Surface-Element"
         End If
     End Sub
