@@ -49,6 +49,7 @@ Partial Module sichern_
     Private Function mup_lesen(neu As Boolean, g0 As Integer) As Boolean
         Dim reader As StreamReader = Nothing
         Dim zeile As String
+        Dim naechste As String = Nothing
         Dim i, k, n3, k0, e0, f0 As Integer
         Dim nel_datei, ngrup_datei, neck_datei As Integer
 
@@ -65,8 +66,13 @@ Partial Module sichern_
 
         On Error GoTo fehler_einladen
         reader = New StreamReader(datei_name)
-        Do Until reader.EndOfStream
-            zeile = reader.ReadLine
+        Do Until reader.EndOfStream And naechste Is Nothing
+            If naechste Is Nothing Then
+                zeile = reader.ReadLine
+            Else
+                zeile = naechste
+                naechste = Nothing
+            End If
             Select Case zeile
                 Case "$NGR"
                     zeile = reader.ReadLine
@@ -130,7 +136,8 @@ Partial Module sichern_
                         zeile = reader.ReadLine
                     Next i
                 Case "$ZOOM"
-                    ' Six values, then optional flag and factor lines: passed over.
+                    ' Six values, then optional flag and factor lines: passed over. A line that
+                    ' is neither is read again as the next block marker.
                     For i = 1 To 6
                         zeile = reader.ReadLine
                     Next i
@@ -142,7 +149,11 @@ Partial Module sichern_
                             For i = 1 To 3
                                 zeile = reader.ReadLine
                             Next i
+                        Else
+                            naechste = zeile
                         End If
+                    Else
+                        naechste = zeile
                     End If
                 Case "$MARKUP"
                     ' A count, then eight lines per text markup (markup_felder 1..8); they are shown.
