@@ -75,6 +75,7 @@ Public Class Camera
         Set(value As Boolean)
             _ProjOrtho = value
             UpdateProjection()
+            UpdateRotation()
         End Set
     End Property
 
@@ -83,9 +84,9 @@ Public Class Camera
             Return _Zoom
         End Get
         Set(value As Single)
-            ' Negative values become 0.1. Values from 0 up to the far distance pass unchanged, and
+            ' Values of zero or below become 0.1. Values up to the far distance pass unchanged, and
             ' larger values are capped at _FarZ.
-            If value < 0 Then
+            If value <= 0 Then
                 value = 0.1F
             ElseIf value > _FarZ Then
                 value = _FarZ
@@ -373,7 +374,10 @@ Public Class Camera
     End Sub
 
     Private Sub UpdateProjection()
-        ' A height of 0 gives an infinite or NaN aspect in Single division, with no exception.
+        If _ClientHeight <= 0 Then
+            UpdateView()
+            Return
+        End If
         _Aspect = CSng(_ClientWidth) / CSng(_ClientHeight)
         ' π/4, which is 45°.
         _FovY = 0.7853982F
