@@ -193,13 +193,13 @@ Public Class Direct2DTarget
         ' Only objects that depend on the client size are rebuilt. The factories and the
         ' clip-space quad do not depend on size and are kept. The render target and surface go
         ' before the texture they wrap.
-        If _D2DRenderTarget IsNot Nothing Then _D2DRenderTarget.Dispose()
-        If _DXGISurface IsNot Nothing Then _DXGISurface.Dispose()
-        If _D3D10Mutex IsNot Nothing Then _D3D10Mutex.Dispose()
-        If _D3D11Mutex IsNot Nothing Then _D3D11Mutex.Dispose()
-        If _DXGIResource IsNot Nothing Then _DXGIResource.Dispose()
-        If _D3D10Texture IsNot Nothing Then _D3D10Texture.Dispose()
-        If _D3D11Texture IsNot Nothing Then _D3D11Texture.Dispose()
+        If _D2DRenderTarget IsNot Nothing Then _D2DRenderTarget.Dispose() : _D2DRenderTarget = Nothing
+        If _DXGISurface IsNot Nothing Then _DXGISurface.Dispose() : _DXGISurface = Nothing
+        If _D3D10Mutex IsNot Nothing Then _D3D10Mutex.Dispose() : _D3D10Mutex = Nothing
+        If _D3D11Mutex IsNot Nothing Then _D3D11Mutex.Dispose() : _D3D11Mutex = Nothing
+        If _DXGIResource IsNot Nothing Then _DXGIResource.Dispose() : _DXGIResource = Nothing
+        If _D3D10Texture IsNot Nothing Then _D3D10Texture.Dispose() : _D3D10Texture = Nothing
+        If _D3D11Texture IsNot Nothing Then _D3D11Texture.Dispose() : _D3D11Texture = Nothing
 
         ' If this fails, LastError records the cause and the render target is not rebuilt.
         If Not CreateSharedResource(clientWidth, clientHeight) Then Exit Sub

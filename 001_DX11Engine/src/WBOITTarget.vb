@@ -261,15 +261,19 @@ Public Class WBOITTarget
     Private Sub ReleaseComObjects()
         If _OpacitySRV IsNot Nothing Then
             _OpacitySRV.Dispose()
+            _OpacitySRV = Nothing
         End If
         If _OpacityRTV IsNot Nothing Then
             _OpacityRTV.Dispose()
+            _OpacityRTV = Nothing
         End If
         If _WeightedColorSRV IsNot Nothing Then
             _WeightedColorSRV.Dispose()
+            _WeightedColorSRV = Nothing
         End If
         If _WeightedColorRTV IsNot Nothing Then
             _WeightedColorRTV.Dispose()
+            _WeightedColorRTV = Nothing
         End If
     End Sub
     ''' <summary>
