@@ -302,6 +302,8 @@ Partial Public Class Form1
                     Dim myGraphics As Graphics = RenderPanel.CreateGraphics()
                     Dim myPen As New Pen(Color.Blue, 1)
                     myGraphics.DrawRectangle(myPen, myRect)
+                    myPen.Dispose()
+                    myGraphics.Dispose()
                     xmin_reck = startx
                     xmax_reck = _MouseProvider.Data.Position.X
                     ymin_reck = starty
