@@ -98,4 +98,23 @@ Public Class CameraTests
         child.Sync(cam.SyncOutput)
         Near(cam.Direction, child.Direction)
     End Sub
+
+    <Fact>
+    Public Sub OrbitCamerasKeepAUsableViewAfterOrthoZeroZoomAndZeroHeight()
+        ' Leaving ortho mode puts the eye back at the zoom distance, a zoom of 0 keeps the eye off the target,
+        ' and a zero height keeps the last projection; the parent and the child camera alike.
+        For Each cam In New Object() {New Camera(200, 200), New CameraChild(200, 200)}
+            cam.Ortho = True
+            cam.SetAbsolute(30, 10, 0)
+            cam.Ortho = False
+            Dim eye As Vector3 = cam.Position, target As Vector3 = cam.Target
+            Assert.Equal(5.0F, (eye - target).Length(), 3)
+            cam.ZoomValue = 0
+            Dim direction As Vector3 = cam.Direction
+            Assert.Equal(1.0F, direction.Length(), 3)
+            cam.OnResize(0, 0)
+            Dim projection As Matrix = cam.Projection
+            Assert.False(Single.IsNaN(projection.M11))
+        Next
+    End Sub
 End Class

@@ -112,6 +112,15 @@ Public Class ReaderTests
         Assert.Equal({Drawing.Color.FromArgb(255, 0, 0), Drawing.Color.FromArgb(0, 0, 255)}, m.GetColors())
         BoxIs(m.Metrics, 0, 5, -1, 1, 0, 2)
         Assert.True(New Mup(MupFile({"LINE2"}, {0})).Is2D)
+        ' A $ZOOM block that ends after its six values, or after its two flag lines, leaves the next block to be read.
+        For Each zoomEnd In {"", " 0| 1|"}
+            Dim f = MupFile({"SHEL3"}, {0})
+            Dim zoom = ("$ZOOM|0|0|0|0|0|0|" & zoomEnd).Split("|"c).Where(Function(s) s <> "")
+            File.WriteAllLines(f, File.ReadAllLines(f).SelectMany(Function(s) If(s = "$COOR", zoom.Append(s), {s})))
+            Dim zoomed As New Mup(f)
+            Assert.True(zoomed.IsValid)
+            Assert.Equal(Points, zoomed.GetVertices())
+        Next
     End Sub
 
     <Fact>
@@ -127,6 +136,9 @@ Public Class ReaderTests
         Assert.False(noCoor.IsValid)
         Assert.NotEqual("", noCoor.ErrorText())
         Assert.Equal(EngineResult.FileNotFound, New Mup(f & ".none").LastError)
+        Dim noGroup As New Mup(MupFile(New String() {}, New Integer() {}))
+        Assert.Equal(EngineResult.InvalidFileFormat, noGroup.LastError)
+        Assert.False(noGroup.IsValid)
     End Sub
 
     ' Two facets sharing an edge: (p0 p1 p2) and (p0 p2 p3).

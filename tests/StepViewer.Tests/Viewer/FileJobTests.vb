@@ -77,7 +77,7 @@ Public Class FileJobTests
     End Function
 
     <Fact>
-    Public Sub LoadAsciiStl_TwoPartsGetTwoGroupsAndColours()
+    Public Sub LoadAsciiStl_AddedPartsGetGroupsAndColours()
         File.WriteAllText(Path.Combine(dir, "a.stl"), Stl(0, 0, 0, 1, 0, 0, 0, 1, 0))
         File.WriteAllText(Path.Combine(dir, "b.stl"), Stl(5, 0, 0, 6, 0, 0, 5, 1, 0, 6, 0, 0, 6, 1, 0, 5, 1, 0))
         Laden(Path.Combine(dir, "a.stl"), Function(f) f.RadioButton1)
@@ -87,6 +87,13 @@ Public Class FileJobTests
         Assert.Equal(6.0F, M.din8(M.kfl(2, 2), 1) + M.xe_z)
         Assert.Equal("255,255,0", Farbe(1))
         Assert.Equal("255,0,0", Farbe(2))
+        ' A third part keeps the colours of the first two.
+        File.WriteAllText(Path.Combine(dir, "c.stl"), Stl(9, 0, 0, 10, 0, 0, 9, 1, 0))
+        Laden(Path.Combine(dir, "c.stl"), Function(f) f.RadioButton1, hinzu:=True)
+        Assert.Equal({4, 3}, {M.nfla, M.ngrup})
+        Assert.Equal("255,255,0", Farbe(1))
+        Assert.Equal("255,0,0", Farbe(2))
+        Assert.Equal("0,255,0", Farbe(3))
     End Sub
 
     <Fact>

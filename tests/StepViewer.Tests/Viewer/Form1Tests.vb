@@ -121,7 +121,7 @@ Public Class Form1Tests
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(kasten, {EventArgs.Empty})
         Assert.True(f1.RibbonCheckBox6.Checked)
         Dim n = Enumerable.Range(1, M.nelka).Count(Function(i) M.in7ka(i, 1) <> M.in7ka(i, 2))
-        Assert.InRange(n, 1, 8)
+        Assert.Equal(8, n)
         Dim f = Puffer(Feld("_ModelKanten1"), GetType(StepViewer.LineListData))
         Assert.Equal(n * 2 * 6, f.Length)
         For v = 0 To 2 * n - 1
@@ -148,6 +148,9 @@ Public Class Form1Tests
         ' Edge mode: each face is its own edge group; a double-click marks the face's edge.
         Klick(f1.RibbonButton25)
         Assert.Equal(1, M.edge_modus_an)
+        Assert.Equal(3, M.le(3))
+        ' A second press keeps the edge groups.
+        Klick(f1.RibbonButton25)
         Assert.Equal(3, M.le(3))
         Doppelklick(Mitte(3))
         Assert.Equal("Edge  3", f1.ToolStripStatusLabel1.Text)

@@ -60,6 +60,12 @@ Public Class OutsideToolTests
         Assert.True(M.neck < 121)
         Assert.Equal("Old Number of Polygons:    200", ms.Label2.Text)
         Assert.Equal("New Number of Polygons: " & Str(M.nel), ms.Label3.Text)
+        Dim differenz = ms.Label6.Text
+        ms.Close()
+        ' Opened again, the window shows the same share.
+        ms = CType(Std("meshsimplify"), StepViewer.meshsimplify)
+        ms.Show()
+        Assert.Equal(differenz, ms.Label6.Text)
         ms.Close()
     End Sub
 

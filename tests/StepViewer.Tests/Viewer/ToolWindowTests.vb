@@ -170,6 +170,20 @@ Public Class ToolWindowTests
         Klick(F1.RibbonLabel75)
         Assert.Equal({10.0F, 0.0F}, {M.din8(2, 1), M.din8(2, 2)})
         Assert.False(F1.Timer5.Enabled)
+
+        ' Moved along x by -5 a tick, at most 20 away: three ticks move it by 15.
+        an.RadioButton2.Checked = True
+        an.RadioButton3.Checked = True
+        an.TextBox3.Text = "-5"
+        an.TextBox5.Text = "20"
+        an.Button1.PerformClick()
+        Klick(F1.RibbonLabel76)
+        F1.Timer5.Enabled = False
+        For t = 1 To 3
+            Privat(F1, "Timer5_Tick_1")
+        Next
+        Assert.Equal(-5.0F, M.din8(2, 1), 4)
+        Klick(F1.RibbonLabel75)
         an.Close()
     End Sub
 
@@ -267,6 +281,17 @@ Public Class ToolWindowTests
         Assert.Equal(0.0F, M.din8(1, 2) + M.ye_z)
         ' Node 2 is also a node of the hidden part 2: left as it was.
         Assert.Equal(10.0F, M.din8(2, 1) + M.xe_z)
+        ' From node 2 on: node 1 is left as it was.
+        Klick(F1.RibbonLabel20)
+        fk = CType(Std("faktor"), StepViewer.faktor)
+        fk.o4.Checked = True
+        fk.o8.Checked = True
+        fk.o9.Checked = False
+        fk.o10.Checked = False
+        fk.o11.Text = "2"
+        fk.o13.Text = "9"
+        fk.Command1.PerformClick()
+        Assert.Equal(7.0F, M.din8(1, 1) + M.xe_z)
     End Sub
 
     <Fact>
@@ -304,6 +329,23 @@ Public Class ToolWindowTests
         Dim mi = CType(Std("modell_infos"), StepViewer.modell_infos)
         Assert.Equal({" 2", " 4", " 2"}, {mi.Label8.Text, mi.Label9.Text, mi.Label10.Text})
         mi.Close()
+
+        ' The arrow built for one point, then rebuilt for the other, between nodes either side of
+        ' the origin (x 5 and -5): it keeps the same two helper nodes, at real coordinates.
+        ModellLaden(5)
+        M.messpunkte(1) = 2
+        M.messpunkte(2) = 3
+        M.messpunkte_erstellen = 1
+        M.bemassung_an = 0
+        M.neck_mess_alt = 0
+        For Each punkt In {1, 2}
+            M.neck_mess = punkt
+            F1.text_und_masspfeil_anzeigen()
+        Next
+        Assert.Equal(6, M.neck)
+        Assert.False(Single.IsNaN(M.din8(6, 1)))
+        M.messpunkte_erstellen = 0
+        M.bemassung_an = 0
     End Sub
 
     <Fact>
