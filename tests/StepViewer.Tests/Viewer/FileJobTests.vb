@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The viewer's file jobs (issue 8) through the import and export forms, the File tab and the
+''' The viewer's file jobs through the import and export forms, the File tab and the
 ''' Subs they call, on files made here: load MUP, STL (ASCII, binary), OBJ, DXF; add a MUP; save;
 ''' export STL, OBJ, DXF; reopen from Last open File; the error paths.
 ''' </summary>

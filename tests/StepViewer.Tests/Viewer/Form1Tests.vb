@@ -4,7 +4,7 @@ Imports SlimDX
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The main window's jobs (issue 9) through Form1's own handlers, on a plate of 2 x 2 squares in the
+''' The main window's jobs through Form1's own handlers, on a plate of 2 x 2 squares in the
 ''' x-z plane, which the first view (Top) faces (8 triangles, 9 nodes, 20 x 20 units; group 1 at
 ''' z 0..10, group 2 at z 10..20), loaded by
 ''' sichern_.einladen. Nothing is drawn under the SlimDX stand-in: the tests check the scene's

@@ -2,7 +2,7 @@ Imports System.Text
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The 3DS import (issue 11) as the user runs it: the _3ds form opens its file dialog on Load,
+''' The 3DS import as the user runs it: the _3ds form opens its file dialog on Load,
 ''' the file picked there is read, listed, turned into the model and saved as netz.fem.
 ''' </summary>
 Public Class Import3DSTests

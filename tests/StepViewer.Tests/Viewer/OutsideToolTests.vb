@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The viewer's jobs that hand their work to outside programs (issue 12), with the stand-ins
+''' The viewer's jobs that hand their work to outside programs, with the stand-ins
 ''' from bin/ put where the viewer looks for them (its own folder, here the tests' folder):
 ''' MeshSimplify (meshlib\meshsim.exe), Check Numbering (meakonxp.exe), Editor (editor.exe).
 ''' </summary>

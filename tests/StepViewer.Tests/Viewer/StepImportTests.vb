@@ -3,7 +3,7 @@ Imports System.Threading
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The viewer's STEP import (issue 13) as the user runs it: File > Import (STEP preselected), the
+''' The viewer's STEP import as the user runs it: File > Import (STEP preselected), the
 ''' file picked, Load File; stepinterface.steploader_starten runs "StepViewer Converter.exe" from the
 ''' program folder bin/, waits for its mup3.txt and loads the model named in line 3 of setting.dat.
 ''' </summary>

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports M = StepViewer.Module1
 
 ''' <summary>
-''' The viewer's tool windows (issue 10) through their own handlers, on the two-triangle model
+''' The viewer's tool windows through their own handlers, on the two-triangle model
 ''' ViewerKit.Mup (nodes 0/0/0, 10/0/0, 0/20/0, 10/20/-5; triangle 1-2-3 in part 1, triangle
 ''' 2-4-3 in the hidden part 2), the cuts and node checks on a three-part grid (GitterLaden): the
 ''' six new windows and the existing ones they work with.
