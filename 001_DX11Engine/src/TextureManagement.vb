@@ -32,15 +32,16 @@ Public Class TextureManagement
 #Region "TextureManagement Destructors"
     Protected Overrides Sub Dispose(disposing As Boolean)
         If Not disposed Then
-            If disposing Then
+            ' With a null device there are no dictionaries to go through.
+            If disposing AndAlso _DicDiffuseMap IsNot Nothing Then
                 ' Disposes every view still stored in either dictionary.
-                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In If(_DicDiffuseMap, New Dictionary(Of String, ShaderResourceView)())
+                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicDiffuseMap
                     If kvp.Value IsNot Nothing Then
                         kvp.Value.Dispose()
                     End If
                 Next
                 ' Release com objects
-                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In If(_DicNormalMap, New Dictionary(Of String, ShaderResourceView)())
+                For Each kvp As KeyValuePair(Of String, ShaderResourceView) In _DicNormalMap
                     If kvp.Value IsNot Nothing Then
                         kvp.Value.Dispose()
                     End If
