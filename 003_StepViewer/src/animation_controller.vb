@@ -297,7 +297,7 @@ man2:
     ''' translate). Field 4 picks the axis or plane, and field 6 gives the angle in degrees or the
     ''' distance per step.
     ''' </summary>
-    Sub aaaa()
+    Sub animationen_schritt()
         Dim x As Single
         Dim y As Single
         Dim i As Integer
