@@ -414,6 +414,8 @@ Partial Public Class import
         ' STL with no "outer loop" text, control falls through to the binary importer, just as it
         ' does on any error.
         If neck_neu > 0 Then
+            ' Only group 1, rewritten on every facet, and this file's group hold an unpacked
+            ' value; the groups between were packed when their files were added.
             For i = 1 To ngrup
                 If i <> 1 And i <> ngrup Then Continue For
                 farbwert = in5(i, 6)
