@@ -556,42 +556,42 @@ Partial Public Class Form1
 
         If edge_modus_an <> 1 Then
 
-        ' If column 4 still matches column 1 at the first and last face, column 4 is first filled
-        ' with the face index, so each face becomes its own edge group.
-        If in7(1, 1) = in7(1, 4) And in7(nfla, 1) = in7(nfla, 4) Then
-            For i5 = 1 To nfla
-                in7(i5, 4) = i5
+            ' If column 4 still matches column 1 at the first and last face, column 4 is first filled
+            ' with the face index, so each face becomes its own edge group.
+            If in7(1, 1) = in7(1, 4) And in7(nfla, 1) = in7(nfla, 4) Then
+                For i5 = 1 To nfla
+                    in7(i5, 4) = i5
+                Next
+            End If
+            edge_modus_an = 1
+            ' Swapping le with column 4 cannot lose data, and swapping again restores the part groups.
+            For i = 1 To nfla
+                i1 = le(i)
+                le(i) = in7(i, 4)
+                in7(i, 4) = i1
             Next
-        End If
-        edge_modus_an = 1
-        ' Swapping le with column 4 cannot lose data, and swapping again restores the part groups.
-        For i = 1 To nfla
-            i1 = le(i)
-            le(i) = in7(i, 4)
-            in7(i, 4) = i1
-        Next
-        ' in55 keeps the part-group table so that part mode can copy it back.
-        ReDim in55(ngrup, 9)
-        For i5 = 1 To ngrup
-            For i6 = 1 To 9
-                in55(i5, i6) = in5(i5, i6)
+            ' in55 keeps the part-group table so that part mode can copy it back.
+            ReDim in55(ngrup, 9)
+            For i5 = 1 To ngrup
+                For i6 = 1 To 9
+                    in55(i5, i6) = in5(i5, i6)
+                Next
             Next
-        Next
-        ngrup = 0
-        For i = 1 To nel
-            If le(i) > ngrup Then ngrup = le(i)
-        Next
-        ' Each edge group takes colour columns 6 to 9 from the part group its face came from.
-        For i = 1 To nfla
-            i3 = in7(i, 4)
-            i2 = le(i)
+            ngrup = 0
+            For i = 1 To nel
+                If le(i) > ngrup Then ngrup = le(i)
+            Next
+            ' Each edge group takes colour columns 6 to 9 from the part group its face came from.
+            For i = 1 To nfla
+                i3 = in7(i, 4)
+                i2 = le(i)
 
-            in5(i2, 7) = in55(i3, 7)
-            in5(i2, 8) = in55(i3, 8)
-            in5(i2, 9) = in55(i3, 9)
-            in5(i2, 6) = in55(i3, 6)
+                in5(i2, 7) = in55(i3, 7)
+                in5(i2, 8) = in55(i3, 8)
+                in5(i2, 9) = in55(i3, 9)
+                in5(i2, 6) = in55(i3, 6)
 
-        Next
+            Next
         End If
         flaechen_modus = 0
         knoten_modus = 0
