@@ -183,26 +183,26 @@ man2:
         myReader = New StreamReader(meansfile)
         Try
 
-        dummy = myReader.ReadLine()
-        datei_name = dummy
+            dummy = myReader.ReadLine()
+            datei_name = dummy
 
-        dummy = myReader.ReadLine()
+            dummy = myReader.ReadLine()
 
-        anzahl_animationen = Val(dummy)
+            anzahl_animationen = Val(dummy)
 
-        Dim j, k As Integer
-        For j = 1 To anzahl_animationen
-            For k = 1 To 14
-                dummy = myReader.ReadLine()
-                animations_felder(k, j) = dummy
-            Next
-            If animations_felder(14, j) = "N" Then
-                dummy = myReader.ReadLine()
-                animations_felder(14, j) = dummy
-                dummy = myReader.ReadLine()
-                animations_felder(15, j) = dummy
-            End If
-        Next j
+            Dim j, k As Integer
+            For j = 1 To anzahl_animationen
+                For k = 1 To 14
+                    dummy = myReader.ReadLine()
+                    animations_felder(k, j) = dummy
+                Next
+                If animations_felder(14, j) = "N" Then
+                    dummy = myReader.ReadLine()
+                    animations_felder(14, j) = dummy
+                    dummy = myReader.ReadLine()
+                    animations_felder(15, j) = dummy
+                End If
+            Next j
 
         Finally
             ' The reader is closed before the follow-up calls run.
