@@ -229,8 +229,8 @@ Public MustInherit Class STLReader
         _StlFileSize = fi.Length                            'File size
         _StlFileDate = fi.LastWriteTime                     'Last modified date and time
 
-        ' Array bounds are inclusive, so this holds five bytes.
-        Dim sHeader(4) As Byte                              'STL headercode
+        ' Array bounds are inclusive, so this holds the 80-byte header and the facet count.
+        Dim sHeader(83) As Byte                             'STL headercode
         Dim sFormat As String                               'STL file format text code
 
         Dim fs As FileStream = Nothing
@@ -242,16 +242,16 @@ Public MustInherit Class STLReader
             fs = New FileStream(_StlFileName, FileMode.Open, FileAccess.Read, FileShare.Read)
             ' In a file shorter than five bytes the unread bytes stay zero, so it cannot match
             ' "solid" and is read as binary.
-            fs.Read(sHeader, 0, 5)
+            fs.Read(sHeader, 0, 84)
             ' Closed here because each reader opens the file again by name from the start.
             fs.Close()
 
             'Convert header to string
-            sFormat = Encoding.ASCII.GetString(sHeader)
+            sFormat = Encoding.ASCII.GetString(sHeader, 0, 5)
 
             ' The comparison ignores case. A binary file whose 80-byte header also begins with
-            ' these five letters goes to the ASCII reader.
-            If LCase(sFormat) = "solid" Then            'Try ASCII format
+            ' these five letters is known by its length, 84 bytes and 50 per counted facet.
+            If LCase(sFormat) = "solid" And _StlFileSize <> 84L + 50L * BitConverter.ToUInt32(sHeader, 80) Then 'Try ASCII format
                 _StlFileFormat = "ASCII"                'Set text format
                 _IsValid = ReadSTLAscii()               'Read ASCII format
             Else

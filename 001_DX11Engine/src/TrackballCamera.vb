@@ -83,11 +83,9 @@ Public Class TrackballCamera
         End Get
         Set(value As Boolean)
             _ProjOrtho = value
-            ' Leaving ortho moves the eye from _CenterZ back to the _Zoom distance before the
-            ' projection is rebuilt.
-            If (value = False) Then
-                UpdateZoom()
-            End If
+            ' Switching moves the eye between the _Zoom distance and the fixed ortho _CenterZ
+            ' before the projection is rebuilt.
+            UpdateZoom()
             UpdateProjection()
         End Set
     End Property

@@ -45,11 +45,9 @@ Public Class TrackballCameraChild
         End Get
         Set(ByVal value As Boolean)
             _ProjOrtho = value
-            ' Leaving ortho re-places the eye at the _Zoom distance before the projection is
-            ' rebuilt.
-            If value = False Then
-                UpdateZoom()
-            End If
+            ' Switching re-places the eye at the _Zoom or the ortho _CenterZ distance before the
+            ' projection is rebuilt.
+            UpdateZoom()
             UpdateProjection()
         End Set
     End Property

@@ -456,6 +456,7 @@ Partial Public Class Form1
             gedrehte_ansicht(7) = 0.519
             gedrehte_ansicht(8) = 0.815
             _Scene.RightHanded = True
+            _Scene.RestoreView(New SlimDX.Quaternion(gedrehte_ansicht(6), gedrehte_ansicht(7), gedrehte_ansicht(8), gedrehte_ansicht(5)), _Scene.Zoom, _Scene.Target)
         Else
             gedrehte_ansicht(5) = 0
             gedrehte_ansicht(6) = 0

@@ -39,12 +39,10 @@ Public Class dxf_save
             Me.Button1.Text = "START"
             dxf_infos = 1
         Else
-            ' The mode follows kantenmodell_modus and nelka, the same tests that preselected the
-            ' options; a later assignment wins, so mode 1 needs kantenmodell_modus = 0, and mode 3
-            ' needs kantenmodell_modus = 1 and nelka > 0.
+            ' The mode follows the option the user leaves checked: parts 1, edges 2, lines 3.
             outside_modus = 1
-            If kantenmodell_modus = 1 Then outside_modus = 2
-            If kantenmodell_modus = 1 And nelka > 0 Then outside_modus = 3
+            If Me.RadioButton2.Checked Then outside_modus = 2
+            If Me.RadioButton3.Checked Then outside_modus = 3
             ' Close does not stop this handler, so the save dialog and the export below still run.
             Me.Close()
             dxf_export_sichern()
@@ -345,8 +343,8 @@ Public Class dxf_save
 
 
         If outside_modus = 2 Then
-            ' As set by Button1_Click, mode 2 means nelka = 0, so this loop then writes nothing
-            ' and only the triangle outlines below appear.
+            ' With no edge lines (nelka = 0) this loop writes nothing and only the triangle
+            ' outlines below appear.
             For i = 1 To nelka
                 p1 = in7ka(i, 1)
                 p2 = in7ka(i, 2)

@@ -508,7 +508,7 @@ may:
                     in7(nfla, jp) = in7(i, jp)
                 Next jp
                 kfl(nfla, 10) = nfla
-                kfl(nfla, 4) = kfl(i, 1)
+                kfl(nfla, 4) = in7(i, 1)
             End If
         Next i
         nel = nfla
@@ -657,6 +657,7 @@ nicht_ruhe:
                 kfl(nfla, 4) = kfl(i, 1)
             End If
         Next i
+        nel = nfla
         Label6.Text = "Structure model has " + Str(neck) + " nodal points and " + Str(nfla) + " elements and " + Str(ngrup) + " element groups"
         Form1.Render2()
 

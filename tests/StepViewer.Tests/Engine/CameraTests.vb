@@ -116,5 +116,11 @@ Public Class CameraTests
             Dim projection As Matrix = cam.Projection
             Assert.False(Single.IsNaN(projection.M11))
         Next
+        ' The trackball cameras put the eye at the fixed ortho distance, (200 - 0.2) / 2, on switching into ortho.
+        For Each cam In New Object() {New TrackballCamera(200, 200), New TrackballCameraChild(200, 200)}
+            cam.Ortho = True
+            Dim eye As Vector3 = cam.Position, target As Vector3 = cam.Target
+            Assert.Equal(99.9F, (eye - target).Length(), 3)
+        Next
     End Sub
 End Class

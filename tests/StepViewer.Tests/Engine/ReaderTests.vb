@@ -157,10 +157,10 @@ Public Class ReaderTests
         Return f
     End Function
 
-    Private Shared Function StlBinary(facets As Integer, written As Integer) As String
+    Private Shared Function StlBinary(facets As Integer, written As Integer, Optional header As String = "") As String
         Dim f = Path.Combine(NewTempDir(), "b.stl")
         Using w As New BinaryWriter(File.Create(f))
-            w.Write(New Byte(79) {})
+            w.Write(Encoding.ASCII.GetBytes(header.PadRight(80, ChrW(0))))
             w.Write(CUInt(facets))
             For Each t In {New Integer() {0, 1, 2}, New Integer() {0, 2, 3}}.Take(written)
                 w.Write(0F) : w.Write(0F) : w.Write(1.0F)
@@ -191,8 +191,8 @@ Public Class ReaderTests
         Assert.Equal({0, 1, 2, 3, 4, 5}, b.GetIndices())
         Assert.Equal(Points(3), b.GetVertices()(5))
         BoxIs(b.Metrics, 0, 5, -1, 1, 0, 2)
-        ' Binary with compact: the same four points as the ASCII file.
-        Assert.Equal(Points, New Stl(StlBinary(2, 2), True).GetVertices())
+        ' Binary with compact, its header beginning "solid" as many exporters write it: the same four points as the ASCII file.
+        Assert.Equal(Points, New Stl(StlBinary(2, 2, "solid part"), True).GetVertices())
     End Sub
 
     <Fact>

@@ -257,6 +257,12 @@ Public Class Form1Tests
         Maus("OnMouseUp", MouseButtons.Left, New Drawing.Point(m1.X + 4, m1.Y + 4))
         Assert.Equal({5.0F, 0F, 5.0F, 10.0F}, {M.xe_za, M.ye_za, M.ze_za, M.xmaxver})
         Assert.Equal(0, M.rechteck_aufziehen)
+        ' Overall view with group 1's third attribute at 70: the isometric main view is shown and saved.
+        M.in5(1, 3) = 70
+        Klick(f1.RibbonLabel13)
+        Dim iso As New Quaternion(-0.1329F, 0.519F, 0.815F, -0.218F)
+        Assert.Equal(iso, Szene.Rotation)
+        Assert.Equal(iso, New Quaternion(M.gedrehte_ansicht(6), M.gedrehte_ansicht(7), M.gedrehte_ansicht(8), M.gedrehte_ansicht(5)))
     End Sub
 
     <Fact>

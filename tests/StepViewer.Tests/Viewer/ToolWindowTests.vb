@@ -119,10 +119,23 @@ Public Class ToolWindowTests
         Assert.Equal({1, 1, 2, 2, 1, 1, 2, 2}, M.le.Skip(1).Take(8))
         kn.Button1.PerformClick()
         Assert.Equal(8, M.nelka)
+        ' DXF export with the edge lines preselected and the edge model picked instead: the 8 lines and the faces' 24 outlines.
+        Dim ex = CType(Std("dxf_save"), StepViewer.dxf_save)
+        ex.Show()
+        ex.Button1.PerformClick()
+        ex.RadioButton2.Checked = True
+        MitDatei(dir & "/kanten.dxf", Sub() ex.Button1.PerformClick())
+        Assert.Equal(32, File.ReadAllLines(Path.Combine(dir, "kanten.dxf")).Count(Function(z) z = "LINE"))
         kn.Button2.PerformClick()
         Dim sa = CType(Std("sauber"), StepViewer.sauber)
         sa.TextBox1.Text = "100"
         Assert.Equal({"Model has more than  7.2 bad Nodes!"}, MitMeldungen(Sub() sa.Button2.PerformClick()))
+        ' A node moved onto its neighbour collapses a face; a second check keeps the count.
+        M.din8(M.kfl(1, 2), 1) = M.din8(M.kfl(1, 1), 1) : M.din8(M.kfl(1, 2), 2) = M.din8(M.kfl(1, 1), 2)
+        sa.TextBox1.Text = "0.000001"
+        sa.Button2.PerformClick()
+        sa.Button2.PerformClick()
+        Assert.Equal({7, 7}, {M.nfla, M.nel})
         sa.Close()
         kn.Button5.PerformClick()
         Assert.Equal({18, 20, 20, 0, 0}, {M.neck, M.nfla, M.nel, M.nelka, M.outside_modus})
@@ -377,6 +390,7 @@ Public Class ToolWindowTests
         MitMeldungen(Sub() sa.Button2.PerformClick())
         Assert.Equal({17, 18, 18}, {M.neck, M.nfla, M.nel})
         Assert.Equal({3, 8, 2, 2, 2}, {M.in7(2, 1), M.in7(2, 2), M.in7(2, 3), M.le(2), M.kfl(2, 10)})
+        Assert.Equal(Enumerable.Range(1, 18).Select(Function(i) M.in7(i, 1)), Enumerable.Range(1, 18).Select(Function(i) M.kfl(i, 4)))
         sa.Close()
     End Sub
 End Class
